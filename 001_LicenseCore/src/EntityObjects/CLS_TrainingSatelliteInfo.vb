@@ -1,0 +1,15 @@
+Namespace EntityObjects
+Public Class CLS_TrainingSatelliteInfo
+
+    Public Property ProgramCode As String
+    Public Property Description As String
+    ''' <summary>
+    ''' CreationDate is a String here, unlike the Date in the other records. No parsing is done.
+    ''' </summary>
+    Public Property CreationDate As String
+    Public Property TrainingProject As Integer
+    Public Property TrainingProjectVersion As String
+    Public Property UrlTrainingVideo As String
+
+End Class
+End Namespace
