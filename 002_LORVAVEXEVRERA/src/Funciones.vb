@@ -25,8 +25,8 @@ Public NotInheritable Class Funciones
         path = Trim(path)
         Dim li As String = Right(path, 1)
 
-        If Not li = "\" Then
-            Return Trim(path) & "\"
+        If Not li = IO.Path.DirectorySeparatorChar Then
+            Return Trim(path) & IO.Path.DirectorySeparatorChar
         Else
             Return Trim(path)
         End If

@@ -196,7 +196,7 @@ Namespace BusinessLayer
         ''' </summary>
         Private Function RegistrarAviso(ByVal ProgramCode As String, ByVal AvisoEstandar As String, ByVal NumeroDeAviso As Integer) As Boolean
             Dim m_CLS_Bitacora As New CLS_Bitacora
-            m_CLS_Bitacora.PushBitacora(gUsuario.ID, eType.Satellites, AvisoEstandar)
+            m_CLS_Bitacora.PushBitacora(gUsuario.ID, eType.Satellites, AvisoEstandar, SystemInformation.ComputerName)
             ' Numbers above 3 are logged silently. MessageBox.Show blocks the calling thread until
             ' the user closes it.
             If NumeroDeAviso <= 3 Then

@@ -41,7 +41,7 @@ Public Class ValidateLicenseSerialKeyXtraUserControl
                 Me.SetProgramMessage("Validando el serial key...")
 
                 Dim _ErrorMessage As String
-                _ErrorMessage = Me.LicenseServiceProxy.ProgramSerialKeyIsValidForRegister(Me.ProgramCode, Me.LicenseTextEdit.Text.Trim)
+                _ErrorMessage = Me.SerialKeyIsValidForRegister(Me.LicenseTextEdit.Text.Trim)
 
                 ' A null or empty message from the service means the key is accepted.
                 If String.IsNullOrEmpty(_ErrorMessage) Then
@@ -65,6 +65,13 @@ Public Class ValidateLicenseSerialKeyXtraUserControl
             Me.FindForm.Cursor = Cursors.Default
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Asks the service whether the key may be registered; "" means it may. The satellite control overrides it.
+    ''' </summary>
+    Protected Overridable Function SerialKeyIsValidForRegister(ByVal SerialKey As String) As String
+        Return Me.LicenseServiceProxy.ProgramSerialKeyIsValidForRegister(Me.ProgramCode, SerialKey)
+    End Function
 
     Private Sub ProductUrlLinkLabel_Click(sender As Object, e As EventArgs) Handles ProductUrlLinkLabel.Click
         Try

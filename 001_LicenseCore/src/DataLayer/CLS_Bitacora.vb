@@ -26,9 +26,9 @@ Namespace DataLayer
         ''' is set.
         ''' </summary>
         Public Sub New()
-            If Not CONFIG Is Nothing Then
-                If Not String.IsNullOrEmpty(CONFIG.EstuderConnectionString) Then
-                    m_ConnectionString = CONFIG.EstuderConnectionString
+            If Not LORVAVEX.EVRERA.GLOBAL.CONFIG Is Nothing Then
+                If Not String.IsNullOrEmpty(LORVAVEX.EVRERA.GLOBAL.CONFIG.EstuderConnectionString) Then
+                    m_ConnectionString = LORVAVEX.EVRERA.GLOBAL.CONFIG.EstuderConnectionString
                 End If
             End If
         End Sub
@@ -41,7 +41,7 @@ Namespace DataLayer
         Public Function PushBitacora(ByVal UserId As Integer, ByVal LogType As eType, ByVal LogMessage As String, ByVal StationName As String) As Integer
             Dim LogId As Integer
             Try
-                If SqlHelper.VerifyDatabaseConnection(CONFIG.PassConnectionString) Then
+                If SqlHelper.VerifyDatabaseConnection(LORVAVEX.EVRERA.GLOBAL.CONFIG.PassConnectionString) Then
                     Dim Sql As New StringBuilder
                     Sql.AppendLine("insert into dbBitacora (userbita, fhabita, horabita, tipobita, descbita, netbita)")
                     ' The date comes from the server's getdate(), but the time text comes from the
@@ -66,7 +66,7 @@ Namespace DataLayer
             ' dateadd/datediff strips the time from FHABITA. The '/' in the format string is the
             ' current culture's date separator.
             dt = SqlHelper.ExecuteDatatable("SELECT b.*, p.nombrepw" & _
-                            " FROM dbBITACORA b, " & CONFIG.DbPass & "..dbTABPASS p" & _
+                            " FROM dbBITACORA b, " & LORVAVEX.EVRERA.GLOBAL.CONFIG.DbPass & "..dbTABPASS p" & _
                             " WHERE b.USERBITA=p.ID and b.TIPOBITA < 100" & _
                             " AND dateadd(dd, datediff(dd, 0, b.FHABITA), 0) between '" & Format(InitialDate, "MM/dd/yyyy") & "'" & _
                             " and '" & Format(FinalDate, "MM/dd/yyyy") & "' order by b.FHABITA desc;", Me.ConnectionString)
@@ -79,7 +79,7 @@ Namespace DataLayer
         Public Function GetSimpleReport(ByVal InitialDate As Date, ByVal FinalDate As Date, ByVal UserId As String) As DataTable
             Dim dt As DataTable
             dt = SqlHelper.ExecuteDatatable("SELECT b.*, p.nombrepw" & _
-                            " FROM dbBITACORA b, " & CONFIG.DbPass & "..dbTABPASS p" & _
+                            " FROM dbBITACORA b, " & LORVAVEX.EVRERA.GLOBAL.CONFIG.DbPass & "..dbTABPASS p" & _
                             " WHERE b.USERBITA=p.ID and b.TIPOBITA < 100" & _
                             " AND dateadd(dd, datediff(dd, 0, b.FHABITA), 0) between '" & Format(InitialDate, "MM/dd/yyyy") & "'" & _
                             " and '" & Format(FinalDate, "MM/dd/yyyy") & "'" & _

@@ -21,9 +21,9 @@ Namespace DataLayer
             End Set
         End Property
         Public Sub New()
-            If Not CONFIG Is Nothing Then
-                If Not String.IsNullOrEmpty(CONFIG.SystemConnectionString) Then
-                    ConnectionString = CONFIG.SystemConnectionString
+            If Not LORVAVEX.EVRERA.GLOBAL.CONFIG Is Nothing Then
+                If Not String.IsNullOrEmpty(LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString) Then
+                    ConnectionString = LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString
                 End If
             End If
         End Sub
@@ -70,7 +70,7 @@ Namespace DataLayer
         ''' Always uses CONFIG.SystemConnectionString, not the ConnectionString property.
         ''' </summary>
         Public Function GetSatellites() As List(Of CLS_SatelliteInfo)
-            Dim dt As DataTable = SqlHelper.ExecuteDatatable("select * from dbSatellites where IsActive = 1", CONFIG.SystemConnectionString)
+            Dim dt As DataTable = SqlHelper.ExecuteDatatable("select * from dbSatellites where IsActive = 1", LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString)
             Dim lst As New List(Of CLS_SatelliteInfo)
             If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
                 For Each Row As DataRow In dt.Rows

@@ -531,4 +531,19 @@ Namespace MinetraLicencias
             End Get
         End Property
     End Class
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.3761.0")>  _
+    Public Delegate Sub HelloWorldCompletedEventHandler(ByVal sender As Object, ByVal e As HelloWorldCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.3761.0")>  _
+    Public Delegate Sub ProgramSerialKeyIsValidForRegisterCompletedEventHandler(ByVal sender As Object, ByVal e As ProgramSerialKeyIsValidForRegisterCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.3761.0")>  _
+    Public Delegate Sub RegisterProgramSerialKeyCompletedEventHandler(ByVal sender As Object, ByVal e As RegisterProgramSerialKeyCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.3761.0")>  _
+    Public Delegate Sub GetProgramSerialKeyCompletedEventHandler(ByVal sender As Object, ByVal e As GetProgramSerialKeyCompletedEventArgs)
+    
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.3761.0")>  _
+    Public Delegate Sub GetProgramSerialKeyByPcMacCompletedEventHandler(ByVal sender As Object, ByVal e As GetProgramSerialKeyByPcMacCompletedEventArgs)
 End Namespace

@@ -2,7 +2,7 @@ Imports System.ComponentModel
 Imports DevExpress.XtraEditors
 Namespace WinForms
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
-Partial Class xCNC260010
+Partial Class LicenseRegistrationForm
     Inherits eBookGeneralRibbonForm
 
     'Form reemplaza a Dispose para limpiar la lista de componentes.
@@ -22,7 +22,7 @@ Partial Class xCNC260010
     'No lo modifique con el editor de código.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(xCNC260010))
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(LicenseRegistrationForm))
         Dim LicenciasProxy1 As New LicenseCore.BusinessLayer.CLS_LicenciasProxy()
         PanelControl1 = New DevExpress.XtraEditors.PanelControl()
         InstructionsLabelControl = New DevExpress.XtraEditors.LabelControl()

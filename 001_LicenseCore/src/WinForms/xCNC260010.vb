@@ -2,11 +2,11 @@ Imports DevExpress.XtraEditors
 
 Namespace WinForms
 '-------------------------------------------------------
-' Clase       : xCNC260010
+' Clase       : LicenseRegistrationForm (forma xCNC260010)
 '
 ' Función     : Forma para validar el número de serie
 '-------------------------------------------------------
-Public Class xCNC260010
+Public Class LicenseRegistrationForm
 
     Private m_LimitarDemo as Boolean
 '-----------------------------------

@@ -55,7 +55,8 @@ Public Class CLS_Banco
 
         'Obtengo el dígito verificador correcto, el cual es el dígito menos significativo de la sumatoria anterior,
         'de esta manera se garantiza que los dígitos verificadores sean dígitos
-        Return CType(suma Mod 10, Integer)
+        ' The check digit completes the sum to the next multiple of 10 (the CLABE rule).
+        Return (10 - suma Mod 10) Mod 10
     End Function
 
     ''' <summary>

@@ -153,6 +153,7 @@ Public Class CLS_Config99
             Else
                 _SystemConnectionString = String.Format("Persist Security Info=False; Integrated Security=True; Initial Catalog={0}; Server={1}", _dbSystem.Trim(), _server.Trim())
             End If
+            CONN_STRING_SIST = _SystemConnectionString
         End Set
     End Property
 
@@ -168,6 +169,7 @@ Public Class CLS_Config99
             Else
                 _PassConnectionString = String.Format("Persist Security Info=False; Integrated Security=True; Initial Catalog={0}; Server={1}", _dbPass.Trim(), _serverPassword.Trim())
             End If
+            CONN_STRING_PASS = _PassConnectionString
         End Set
     End Property
 
@@ -237,6 +239,7 @@ Public Class CLS_Config99
         End Get
         Set(ByVal value As String)
             _SystemConnectionString = value
+            CONN_STRING_SIST = value
         End Set
     End Property
 
@@ -246,6 +249,7 @@ Public Class CLS_Config99
         End Get
         Set(ByVal value As String)
             _PassConnectionString = value
+            CONN_STRING_PASS = value
         End Set
     End Property
 
@@ -314,12 +318,12 @@ Public Class CLS_Config99
     End Property
 
     Public Sub New()
-        _configFileName = Environment.CurrentDirectory & "\Espirit.sys"
+        _configFileName = IO.Path.Combine(Environment.CurrentDirectory, "Espirit.sys")
         ClearProperties()
     End Sub
 
     Public Sub New(SystemName As String)
-        _configFileName = Application.StartupPath & "\" & SystemName & ".sys"
+        _configFileName = IO.Path.Combine(Application.StartupPath, SystemName & ".sys")
         ClearProperties()
     End Sub
 
@@ -394,6 +398,8 @@ Public Class CLS_Config99
         Else
             _EstuderConnectionString = String.Format("Persist Security Info=False; Integrated Security=True; Initial Catalog={0}; Server={1}", _dbEstuder.Trim(), _serverEstuder.Trim())
         End If
+        ' The legacy fields read by the data classes hold the same strings.
+        CONN_STRING_SIST = _SystemConnectionString : CONN_STRING_PASS = _PassConnectionString
     End Sub
 
     Private Sub Read_OLD()

@@ -58,6 +58,18 @@ Public Class CLS_ServerZeroClient
         CERRARSE = 3
         GUARDAR_EN_BITACORA = 4
         PROCESAR_VARIABLE = 5
+        ' Names used by ServerZero (003/004). A name that another end sends under a different name shares its value,
+        ' so the receiver's test still matches: the value is what travels on the wire.
+        TEST_CLIENT = ESTATUS
+        EXECUTE_PROCESS = INICIAR_PROCESO
+        EXECUTE_TASK = EXECUTE_PROCESS
+        PROCESS_VARIABLE = PROCESAR_VARIABLE
+        GET_MONITORING_STATUS = 6
+        FireAndForget = GET_MONITORING_STATUS
+        EXECUTE_TASK_RESULT = 7
+        START_MONITORING = 8
+        STOP_MONITORING = 9
+        GET_EXECUTE_TASKS_LIST = 10
     End Enum
     Public Class Response
         Public Property Id As String
@@ -165,7 +177,7 @@ Public Class CLS_ServerZeroClient
             If e.IsConnected Then
                 ChangeStatus(eStatus.CONECTADO)
                 Dim messageType1 As New MessageType With {
-                .Type = eMessageType.REGISTER_APPLICATION,
+                .Type = eMessageType.RegisterApplication,
                 .Data = CLS_Json.SerializeObject(ClientInfo)}
                 client.Send(CLS_Json.SerializeObject(messageType1))
             Else
@@ -195,7 +207,7 @@ Public Class CLS_ServerZeroClient
                     If receivedResponse IsNot Nothing Then
                         RaiseEvent OnResponse(Me, receivedResponse)
                     End If
-                Case eMessageType.MONITORING_STATUS
+                Case eMessageType.MonitoringStatus
                     Dim monitorStatus = TryCast(CLS_Json.DeserializeObject(messageReceived.Data, GetType(MonitoringStatus)), MonitoringStatus)
                     If monitorStatus IsNot Nothing Then
                         ' When monitoring ends, the status goes back to CONECTADO rather than to
@@ -240,10 +252,10 @@ Public Class CLS_ServerZeroClient
     ''' Members take the implicit values 0 to 3, so reordering them changes their numbers.
     ''' </summary>
     Public Enum eMessageType
-        REQUEST
-        RESPONSE
-        REGISTER_APPLICATION
-        MONITORING_STATUS
+        Request
+        Response
+        RegisterApplication
+        MonitoringStatus
     End Enum
 End Class
 End Namespace

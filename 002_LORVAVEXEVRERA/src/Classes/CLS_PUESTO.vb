@@ -58,7 +58,7 @@ Partial Public Class CLS_PUESTO
 
             ' The permissions are saved only after the row exists, because they are keyed by the
             ' identity returned here.
-            Dim nResult As Integer = CInt(SqlHelper.ExecuteScalar(sql, GLOBAL.CONFIG.CONN_STRING_PASS))
+            Dim nResult As Integer = CInt(SqlHelper.ExecuteScalar(sql, [GLOBAL].CONFIG.CONN_STRING_PASS))
 
             'inserto permisos
             m_PERMISOS.SetPermisosPuesto_(nResult)
@@ -87,7 +87,7 @@ Partial Public Class CLS_PUESTO
                 & Replace(License, "'", "''") + "')" _
                 & " Select @@IDENTITY As 'Identity'"
 
-            Dim nResult As Integer = CInt(SqlHelper.ExecuteScalar(sql, GLOBAL.CONFIG_CORP.DbMinetraConnectionString))
+            Dim nResult As Integer = CInt(SqlHelper.ExecuteScalar(sql, [GLOBAL].CONFIG_CORP.DbMinetraConnectionString))
             Return nResult
 
 
@@ -148,7 +148,7 @@ Partial Public Class CLS_PUESTO
                 & "HORAFIN='" & Format(m_HORAFIN, "HH:mm:ss") + "' " _
                 & " WHERE CVEPUESS='" + Replace(_CLAVE, "'", "''") + "';"
 
-            Dim nResult As Integer = SqlHelper.ExecuteNonQuery(sql, GLOBAL.CONFIG.CONN_STRING_PASS)
+            Dim nResult As Integer = SqlHelper.ExecuteNonQuery(sql, [GLOBAL].CONFIG.CONN_STRING_PASS)
 
             'inserto permisos
             m_PERMISOS.SetPermisosPuesto_(nResult)
@@ -169,7 +169,7 @@ Partial Public Class CLS_PUESTO
             sql.AppendLine("dbTABPASS ON dbTABPUESS.ID = dbTABPASS.PUESTO ")
             sql.AppendLine(String.Format("WHERE PUESTO = {0}", _ID))
 
-            Dim dt As DataTable = SqlHelper.ExecuteDatatable(sql.ToString, GLOBAL.CONFIG.CONN_STRING_PASS)
+            Dim dt As DataTable = SqlHelper.ExecuteDatatable(sql.ToString, [GLOBAL].CONFIG.CONN_STRING_PASS)
 
             If dt IsNot Nothing Then
                 If dt.Rows.Count > 0 Then
@@ -181,7 +181,7 @@ Partial Public Class CLS_PUESTO
             ' @@RowCount returns 1 when the row was deleted and 0 when no row had this ID.
             sql.AppendLine(String.Format("delete dbTABPUESS where ID = {0} select @@RowCount; ", _ID))
 
-            Return CInt(SqlHelper.ExecuteScalar(sql.ToString, GLOBAL.CONFIG.CONN_STRING_PASS))
+            Return CInt(SqlHelper.ExecuteScalar(sql.ToString, [GLOBAL].CONFIG.CONN_STRING_PASS))
 
         Catch ex As Exception
             MessageBox.Show("Delete.Puesto: " + ex.Message)
@@ -191,9 +191,9 @@ Partial Public Class CLS_PUESTO
         Dim dtResult As DataTable = Nothing
 
         Try
-            ' GLOBAL.LoadFromDbMinetra chooses the corporate or local database. On error a
+            ' [GLOBAL].LoadFromDbMinetra chooses the corporate or local database. On error a
             ' message is shown and Nothing is returned.
-            If GLOBAL.LoadFromDbMinetra Then
+            If [GLOBAL].LoadFromDbMinetra Then
                 dtResult = GetAllPuestosDbMinetra()
             Else
                 dtResult = GetAllPuestosDbPass()
@@ -206,14 +206,14 @@ Partial Public Class CLS_PUESTO
     End Function
     Shared Function GetAllPuestosDbPass() As DataTable
         Dim sql As String = "SELECT ID, CVEPUESS, DESPUESS FROM dbTABPUESS;"
-        Return SqlHelper.ExecuteDatatable(sql, GLOBAL.CONFIG.CONN_STRING_PASS)
+        Return SqlHelper.ExecuteDatatable(sql, [GLOBAL].CONFIG.CONN_STRING_PASS)
     End Function
     Shared Function GetAllPuestosDbMinetra() As DataTable
         ' CVE_ENC is aliased as ID so callers read the same column name from either source. In
         ' corporate mode the IDs are therefore CVE_ENC values and must be looked up with
         ' GetPuestoByIdDbMinetra, not with the local table's ID.
         Dim sql As String = "SELECT CVE_ENC AS ID, CVEPUESS, DESPUESS FROM dbTABPUESS;"
-        Return SqlHelper.ExecuteDatatable(sql, GLOBAL.CONFIG_CORP.DbMinetraConnectionString)
+        Return SqlHelper.ExecuteDatatable(sql, [GLOBAL].CONFIG_CORP.DbMinetraConnectionString)
     End Function
     ''' <summary>
     ''' Returns every column from the database the caller names, and rethrows errors wrapped instead
@@ -233,7 +233,7 @@ Partial Public Class CLS_PUESTO
     ''' The meaning of nID depends on the active source: ID locally, CVE_ENC in corporate mode.
     ''' </summary>
     Public Shared Function GetPuestoById_(ByVal nID As Integer) As CLS_PUESTO
-        If GLOBAL.LoadFromDbMinetra = False Then
+        If [GLOBAL].LoadFromDbMinetra = False Then
             Return GetPuestoByIdDbPass(nID)
         Else
             Return GetPuestoByIdDbMinetra(nID)
@@ -249,7 +249,7 @@ Partial Public Class CLS_PUESTO
 
     End Function
     Shared Function GetPuestoByClave_(ByVal cCLAVE As String) As CLS_PUESTO
-        If GLOBAL.LoadFromDbMinetra = False Then
+        If [GLOBAL].LoadFromDbMinetra = False Then
             Return GetPuestoByClaveDbPass(cCLAVE)
         Else
             Return GetPuestoByClaveDbMinetra(cCLAVE)
@@ -271,7 +271,7 @@ Partial Public Class CLS_PUESTO
     Private Shared Function GetPuesto_(ByVal sql As String) As CLS_PUESTO
         Dim oResult As CLS_PUESTO = Nothing
         Try
-            Dim dt As DataTable = SqlHelper.ExecuteDatatable(sql, GLOBAL.CONFIG.CONN_STRING_PASS)
+            Dim dt As DataTable = SqlHelper.ExecuteDatatable(sql, [GLOBAL].CONFIG.CONN_STRING_PASS)
             Dim oPuesto As New CLS_PUESTO
             If dt IsNot Nothing Then
                 If dt.Rows.Count > 0 Then
@@ -317,7 +317,7 @@ Partial Public Class CLS_PUESTO
     Private Shared Function GetPuestoDbMinetra(ByVal sql As String) As CLS_PUESTO
         Dim oResult As CLS_PUESTO = Nothing
         Try
-            Dim dt As DataTable = SqlHelper.ExecuteDatatable(sql, GLOBAL.CONFIG_CORP.DbMinetraConnectionString)
+            Dim dt As DataTable = SqlHelper.ExecuteDatatable(sql, [GLOBAL].CONFIG_CORP.DbMinetraConnectionString)
             Dim oPuesto As New CLS_PUESTO
             If dt IsNot Nothing Then
                 If dt.Rows.Count > 0 Then

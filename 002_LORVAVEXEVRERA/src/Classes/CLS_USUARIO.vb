@@ -773,7 +773,7 @@ Public Class CLS_USUARIO
                 Dim DT = SqlHelper.ExecuteDatatable(Q, PassConnectionString)
 
                 If DT IsNot Nothing AndAlso DT.Rows.Count > 0 Then
-                    Dim Password As String = DT(0)("PASET")
+                    Dim Password As String = DT.Rows(0)("PASET")
                     Return Password
                 Else
                     Throw New Exception("Email no registrado a ningún usuario.")
@@ -1277,8 +1277,8 @@ Public Class CLS_USUARIO
                             End If
                         End If
 
-                        Usuarios.m_GroupId = If(Not IsDBNull(dtUserGroupsInfo(0).Item("GROUP_ID")), dtUserGroupsInfo(0).Item("GROUP_ID"), 1)
-                        Usuarios.m_GroupCode = dtUserGroupsInfo(0).Item("GROUP_NAME").ToString.Trim
+                        Usuarios.m_GroupId = If(Not IsDBNull(dtUserGroupsInfo.Rows(0).Item("GROUP_ID")), dtUserGroupsInfo.Rows(0).Item("GROUP_ID"), 1)
+                        Usuarios.m_GroupCode = dtUserGroupsInfo.Rows(0).Item("GROUP_NAME").ToString.Trim
 
                         Usuarios.m_GroupsInfo.Clear()
                         dtUserGroupsInfo.Columns("GROUP_ID").ColumnName = "ID"
@@ -2538,7 +2538,7 @@ Public Class CLS_USUARIO
 
             dt.Rows.Add(New Object() {1, "Grupo Default", 99, 1, 31, "00:00:00", "23:59:59", "       "})
         End If
-        UserRow("GROUP_NAME") = dt(0)("GROUP_NAME")
+        UserRow("GROUP_NAME") = dt.Rows(0)("GROUP_NAME")
         UserRow("NIVEL3") = dt.Compute("MIN(NIVEL3)", "")
         UserRow("DIAINI3") = dt.Compute("MIN(DIAINI3)", "")
         UserRow("DIAFIN3") = dt.Compute("MAX(DIAFIN3)", "")

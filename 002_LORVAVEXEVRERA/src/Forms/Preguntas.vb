@@ -30,7 +30,7 @@ Public Class Preguntas
 
 
         Try
-            DataAdapt = New SqlClient.SqlDataAdapter(sSQL, GLOBAL.CONFIG.CONN_STRING_PASS)
+            DataAdapt = New SqlClient.SqlDataAdapter(sSQL, [GLOBAL].CONFIG.CONN_STRING_PASS)
             ds = New DataSet
             DataAdapt.MissingSchemaAction = MissingSchemaAction.AddWithKey
             DataAdapt.Fill(ds)
@@ -76,7 +76,7 @@ Public Class Preguntas
     'Metodo de conexion
     Private Sub Conectar()
         Dim sqlConx As New SqlClient.SqlConnection
-        sqlConx.ConnectionString = GLOBAL.CONFIG.CONN_STRING_PASS
+        sqlConx.ConnectionString = [GLOBAL].CONFIG.CONN_STRING_PASS
         sqlConx.Open()
     End Sub
     'Fin del metodo de conexion

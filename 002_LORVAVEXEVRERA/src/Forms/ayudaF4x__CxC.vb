@@ -478,7 +478,7 @@ Public Class ayudaF4x__CxC
         ' Take up extra space of the data grid if there is any
         '--------------------------------------------------------------------------------------------------------------------
 
-        Dim table As Data.DataTable = ucrGrid.DataSource
+        Dim table As DataTable = ucrGrid.DataSource
 
         Dim dtColumnas As Integer = table.Columns.Count
 

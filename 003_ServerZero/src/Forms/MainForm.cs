@@ -120,6 +120,12 @@ namespace ServerZero.Forms
         /// <param name="e"></param>
         private void Client_OnServerZeroConnection(LORVAVEX.EVRERA.BusinessLayer.CLS_ServerZeroClient.ConnectionStatus e)
         {
+			// The client raises its events on the socket's thread; the window changes on its own thread.
+			if (InvokeRequired)
+			{
+				if (!IsDisposed) BeginInvoke(new Action(() => Client_OnServerZeroConnection(e)));
+				return;
+			}
 			// This flag gates the execution queries made in the monitor tick.
 			ConnectedWithService = e.IsConnected;
 			if (e.IsConnected)
@@ -159,6 +165,11 @@ namespace ServerZero.Forms
 
 		private void Client_OnResponse(LORVAVEX.EVRERA.BusinessLayer.CLS_ServerZeroClient sender, LORVAVEX.EVRERA.BusinessLayer.CLS_ServerZeroClient.Response e)
 		{
+			if (InvokeRequired)
+			{
+				if (!IsDisposed) BeginInvoke(new Action(() => Client_OnResponse(sender, e)));
+				return;
+			}
 			try
 			{
 				// Responses are dispatched by Id, and unknown Ids are ignored. Exceptions rethrown

@@ -20,8 +20,8 @@ namespace ServerZeroCore.BusinessLayer
 		#region METHODS...
 		/// <summary>
 		/// Every field, including the last, is followed by '|', so a full line splits into 14 parts
-		/// with an empty final part. A '|' or a newline inside Message or Description shifts the
-		/// fields of that line when it is read back.
+		/// with an empty final part. Newlines and '|' inside Message or Description are written as
+		/// ' ' and '/' (OneLine), so they cannot shift the fields of that line when it is read back.
 		/// </summary>
 		public static void Save(CLS_Bitacora_Info BitacoraInfo)
         {
@@ -31,13 +31,13 @@ namespace ServerZeroCore.BusinessLayer
 				log.AppendFormat("{0}|", BitacoraInfo.ScheduledTaskKey);
 				log.AppendFormat("{0}|", BitacoraInfo.TaskKey);
 				log.AppendFormat("{0}|", BitacoraInfo.TaskType);
-				log.AppendFormat("{0}|", BitacoraInfo.Description);
+				log.AppendFormat("{0}|", OneLine(BitacoraInfo.Description));
 				log.AppendFormat("{0}|", BitacoraInfo.Periodicity);
 				log.AppendFormat("{0}|", BitacoraInfo.ExecutionDate.ToString("yyyy-MM-dd HH:mm:ss"));
 				log.AppendFormat("{0}|", BitacoraInfo.Status);
 				log.AppendFormat("{0}|", BitacoraInfo.Success);
 				log.AppendFormat("{0}|", BitacoraInfo.ExecutingMode);
-				log.AppendFormat("{0}|", BitacoraInfo.Message);
+				log.AppendFormat("{0}|", OneLine(BitacoraInfo.Message));
 				log.AppendFormat("{0}|", BitacoraInfo.ExecutionKey);
 				log.AppendFormat("{0}|", BitacoraInfo.AttemptNumber);
 				log.AppendFormat("{0}|", BitacoraInfo.StatusId);
@@ -61,6 +61,8 @@ namespace ServerZeroCore.BusinessLayer
 				throw new Exception(string.Format("Save: {0}", ex.Message));
 			}
         }
+
+		private static string OneLine(string text) => (text ?? string.Empty).Replace("\r\n", " ").Replace('\r', ' ').Replace('\n', ' ').Replace('|', '/');
 
 		/// <summary>
 		/// A missing file gives an empty list. Each line becomes one entry, so a blank line adds an

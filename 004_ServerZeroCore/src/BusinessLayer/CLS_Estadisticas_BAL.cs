@@ -1,5 +1,5 @@
 using LORVAVEX.EVRERA;
-using ServerZeroCore.Global.Authorization;
+using static ServerZeroCore.Global.Authorization;
 using ServerZeroCore.StatisticalService;
 using System;
 using System.IO;

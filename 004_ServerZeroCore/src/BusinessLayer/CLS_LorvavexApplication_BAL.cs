@@ -1,5 +1,5 @@
 using LORVAVEX.EVRERA.BusinessLayer;
-using LORVAVEX.EVRERA.BusinessLayer.CLS_ServerZeroClient;
+using static LORVAVEX.EVRERA.BusinessLayer.CLS_ServerZeroClient;
 using ServerZeroCore.Global;
 using System;
 using System.Collections.Generic;

@@ -33,6 +33,8 @@ namespace ServerZeroCore.BusinessLayer
 		private string LastTrayErrorMessage = null;
 		private bool LastLinceseVerificationLoaded = false;
 		private DateTime LastVerifyDate = DateTime.MinValue;
+		// Kept in a field so it lives as long as the monitor.
+		private FileSystemWatcher watcher;
 
 		#endregion
 
@@ -57,7 +59,7 @@ namespace ServerZeroCore.BusinessLayer
 			Task.Factory.StartNew(() => Monitoring(), MonitoringTokenSource.Token, TaskCreationOptions.LongRunning, TaskScheduler.Default);
 
 			// monitor para detectar cambios en la licencia
-			FileSystemWatcher watcher = new FileSystemWatcher
+			watcher = new FileSystemWatcher
 			{
 				Path = AppDomain.CurrentDomain.BaseDirectory,
 				Filter = "ServerZero.sys",
@@ -72,9 +74,8 @@ namespace ServerZeroCore.BusinessLayer
 		{
 			if (MonitoringTokenSource != null)
 			{
+				// Not disposed here: the loop still reads it to see the cancellation and end.
 				MonitoringTokenSource.Cancel();
-				MonitoringTokenSource.Dispose();
-				MonitoringTokenSource = null;
 				Funciones.Log("Monitorear tareas detenido", EventLogEntryType.Information);
 			}
 		}

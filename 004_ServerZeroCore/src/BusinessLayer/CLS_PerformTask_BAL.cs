@@ -1,6 +1,6 @@
 using LORVAVEX.EVRERA.BackgroundTask;
 using LORVAVEX.EVRERA.BusinessLayer;
-using LORVAVEX.EVRERA.BusinessLayer.CLS_ServerZeroClient;
+using static LORVAVEX.EVRERA.BusinessLayer.CLS_ServerZeroClient;
 using LORVAVEX.EVRERA.Common;
 using ServerZeroCore.DataLayer;
 using ServerZeroCore.EntityObjects;
@@ -224,12 +224,12 @@ namespace ServerZeroCore.BusinessLayer
                 if (ScheduledTaskInfo != null)
                 {
                     BitacoraInfo.ScheduledTaskKey = ScheduledTaskInfo.Key;
-                    BitacoraInfo.Periodicity = Enum.GetName(ScheduledTaskInfo.Periodicity.GetType(), ScheduledTaskInfo.Periodicity);
+                    BitacoraInfo.Periodicity = Enumeradores.Name(ScheduledTaskInfo.Periodicity);
                 }
 
                 BitacoraInfo.ExecutingMode = Enum.GetName(ModoEjecucion.GetType(), ModoEjecucion);
                 BitacoraInfo.TaskKey = TaskInfo.Key;
-                BitacoraInfo.TaskType = Enum.GetName(TaskInfo.TaskType.GetType(), TaskInfo.TaskType);
+                BitacoraInfo.TaskType = Enumeradores.Name(TaskInfo.TaskType);
                 BitacoraInfo.Description = TaskInfo.TaskDescription;
                 BitacoraInfo.ExecutionDate = ExecutionDate;
 
@@ -353,7 +353,7 @@ namespace ServerZeroCore.BusinessLayer
 
                         if (TaskInfo.TimeOut > 0)
                         {
-                            if (!Process.WaitForExit(TaskInfo.TimeOut * 60000))
+                            if (!Funciones.WaitForExit(Process, TaskInfo.TimeOut * 60000))
                             {
                                 Process.Kill();
                                 throw new Exception("La aplicación tardó mucho en finalizar. Proceso cancelado por configuración de usuario.");
@@ -361,7 +361,7 @@ namespace ServerZeroCore.BusinessLayer
                         }
                         else
                         {
-                            Process.WaitForExit();
+                            Funciones.WaitForExit(Process, -1);
                         }
                     }
                     catch (Exception ex)
@@ -702,10 +702,13 @@ namespace ServerZeroCore.BusinessLayer
             {
                 //SOLICITUD PARA QUE EL CLIENTE PROCESE LA TAREA REMOTA
                 Request Request = new Request();
-                Request.ResquestType = eRequestType.EXECUTE_PROCESS;
+                Request.ResquestType = eRequestType.EXECUTE_TASK;
                 Request.Description = "EXECUTE_TASK";
                 Request.Data = CLS_Json.SerializeObject(TaskInfo);
                 CLS_Json.DeserializeObject(Request.Data, typeof(CLS_Task_Info));
+                // Stored before sending, so a result that arrives before the first response is kept.
+                RequestId = Request.Id;
+                Server.AddStoredExecuteTaskRequestId(RequestId);
 
                 Response response = Server.SendRequest(ClientAppId, string.Empty, Request);
 
@@ -720,9 +723,6 @@ namespace ServerZeroCore.BusinessLayer
                 }
 
                 //ESPERAR EL RESULTADO DE LA EJECUCIÓN DE LA TAREA
-                RequestId = Request.Id;
-                Server.AddStoredExecuteTaskRequestId(RequestId);
-
                 using (ManualResetEvent RequestReceivedDone = new ManualResetEvent(false))
                 {
                     //ESPERAR COINCIDENCIA EN LA SOLICITUD RECIBIDA PARA CAMBIAR LA VARIABLE RequestReceivedDone
@@ -1191,7 +1191,7 @@ namespace ServerZeroCore.BusinessLayer
                             {
                                 try
                                 {
-                                    if (!string.IsNullOrWhiteSpace(BitacoraItemInfo.TaskType) && BitacoraItemInfo.TaskType.Trim().Equals(Enumeradores.eTipoTarea.EJECUTAR_PROCESO.ToString(), StringComparison.OrdinalIgnoreCase) && BitacoraItemInfo.Data != null && !string.IsNullOrWhiteSpace(BitacoraItemInfo.Data.ToString()))
+                                    if (!string.IsNullOrWhiteSpace(BitacoraItemInfo.TaskType) && BitacoraItemInfo.TaskType.Trim().Equals(nameof(Enumeradores.eTipoTarea.EJECUTAR_PROCESO), StringComparison.OrdinalIgnoreCase) && BitacoraItemInfo.Data != null && !string.IsNullOrWhiteSpace(BitacoraItemInfo.Data.ToString()))
                                     {
                                         if (File.Exists(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "TableResponse.txt")))
                                         {

@@ -23,7 +23,7 @@ namespace ServerZeroCore.BusinessLayer
         {
             // Builds the OneSignal create-notification request by hand and returns true only when
             // the response body has no "errors" text; any other outcome throws.
-            HttpWebRequest request = WebRequest.Create("https://onesignal.com/api/v1/notifications") as HttpWebRequest;
+            HttpWebRequest request = WebRequest.Create(Properties.Settings.Default.PushNotificationsUrl) as HttpWebRequest;
             request.KeepAlive = true;
             request.Method = "POST";
             request.ContentType = "application/json; charset=utf-8";

@@ -136,6 +136,7 @@ namespace ServerZeroCore.BusinessLayer
             CLS_ServerZeroClient.Request executeTaskResult = new CLS_ServerZeroClient.Request()
             {
                 Id = request.Id
+                , ResquestType = CLS_ServerZeroClient.eRequestType.EXECUTE_TASK_RESULT
                 , Description = "EXECUTE_TASK_RESULT"
             };
             CLS_TaskResult_Info taskResult = new CLS_TaskResult_Info();
@@ -148,9 +149,9 @@ namespace ServerZeroCore.BusinessLayer
 
 				CLS_PerformTask_BAL performTask = new CLS_PerformTask_BAL();
 				taskInfo.RemoteExecution = false;
-				var performTaskResult = performTask.PerformTask(taskInfo, respaldo: null, execution, Enumeradores.eModoEjecucion.REMOTO, comando: string.Empty);
+				var performTaskResult = performTask.PerformTask(taskInfo, null, execution, Enumeradores.eModoEjecucion.REMOTO, string.Empty);
 				
-                taskResult.Status = performTaskResult.Success ? Enumeradores.eTaskStatus.SUCCESSFUL : Enumeradores.eTaskStatus.ERROR;
+                taskResult.Status = performTaskResult.Success ? Enumeradores.eTaskStatus.OK : Enumeradores.eTaskStatus.ERROR;
                 taskResult.Message = performTaskResult.Message;
             }
             catch (Exception ex)

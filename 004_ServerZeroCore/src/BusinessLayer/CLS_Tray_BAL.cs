@@ -21,7 +21,7 @@ namespace ServerZeroCore.BusinessLayer
         {
             try
             {
-                Process[] procs = Process.GetProcessesByName("ServerZeroTray");
+                Process[] procs = Funciones.GetProcessesByName("ServerZeroTray");
                 // Only the first match is used when several processes share the name; the rest are
                 // neither checked nor killed.
                 return procs.Length > 0 ? procs[0] : null;

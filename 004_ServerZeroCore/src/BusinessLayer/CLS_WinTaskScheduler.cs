@@ -155,7 +155,7 @@ namespace ServerZeroCore.BusinessLayer
                         {
                             DeleteServerZeroTrayTask();
                             // Si la tarea no es valida, también forza un reinicio de la bandeja, por si está ejecutándose
-                            Process[] proc = Process.GetProcessesByName(ServerZeroTrayWinTask);
+                            Process[] proc = Global.Funciones.GetProcessesByName(ServerZeroTrayWinTask);
                             if (proc.Length > 0)
                             {
                                 foreach (Process task in proc)

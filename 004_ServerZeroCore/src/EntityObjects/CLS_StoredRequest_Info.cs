@@ -1,4 +1,4 @@
-using LORVAVEX.EVRERA.BusinessLayer.CLS_ServerZeroClient;
+using static LORVAVEX.EVRERA.BusinessLayer.CLS_ServerZeroClient;
 
 namespace ServerZeroCore.EntityObjects
 {

@@ -3,6 +3,16 @@ namespace ServerZeroCore.Global
     public class Enumeradores
     {
         /// <summary>
+        /// First declared name of a value: ToString and Enum.GetName may return an alias (e.g. Compuesta for LISTA_DE_TAREAS).
+        /// </summary>
+        public static string Name(System.Enum Value)
+        {
+            foreach (var field in Value.GetType().GetFields(System.Reflection.BindingFlags.Public | System.Reflection.BindingFlags.Static))
+                if (field.GetValue(null).Equals(Value)) return field.Name;
+            return Value.ToString();
+        }
+
+        /// <summary>
         /// The values run from 1 to 7 starting at Sunday, which is one more than System.DayOfWeek,
         /// so converting between them needs an offset; 0 means no day.
         /// </summary>
@@ -84,7 +94,9 @@ namespace ServerZeroCore.Global
             /// <summary>
             /// Monitoreo
             /// </summary>
-            MONITOREO
+            MONITOREO,
+            // Names used by the ServerZero window (same values)
+            SinDefinir = NINGUNO, FechaEspecifica = FECHA_ESPECIFICA, Una_Vez = FECHA_ESPECIFICA, Diario = DIARIO, Semanal = SEMANAL, Mensual = MENSUAL, Monitoreo = MONITOREO
         }
 
         /// <summary>
@@ -179,7 +191,13 @@ namespace ServerZeroCore.Global
             /// <summary>
             /// Tarea programada tipo: SOLICITUD DE NOTIFICACIÓN POR WEB SERVICE
             /// </summary>
-            SOLICITUD_DE_NOTIFICACION_POR_WEB_SERVICE
+            SOLICITUD_DE_NOTIFICACION_POR_WEB_SERVICE,
+            // Names used by the ServerZero window (same values)
+            Ninguna = NINGUNO, CriteriosCantidad = EJECUTAR_APLICACION, CriteriosFecha = LISTA_DE_TAREAS, Compuesta = LISTA_DE_TAREAS,
+            EliminarCriterios = ENVIAR_CORREO, EliminarReportes = ENVIAR_NOTIFICACION_PUSH, MasterPolitico = MONITOREAR_APLICACION,
+            MonitorearAplicacion = MONITOREAR_APLICACION, Monitoreo = MONITOREAR_APLICACION, MasterPoliticoCombinar = MONITOREAR_BASE_DE_DATOS,
+            ObtenerCriterios = MONITOREAR_EQUIPO_EN_RED, ReportesCarteraPolitica = EJECUTAR_PROCESO, ReportesGlobal = SOLICITUD_DE_NOTIFICACION,
+            ReportesPolitico = SOLICITUD_DE_NOTIFICACION_POR_WEB_SERVICE
         }
     }
 }

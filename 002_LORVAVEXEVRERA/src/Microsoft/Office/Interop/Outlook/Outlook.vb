@@ -64,6 +64,25 @@ Namespace Global.Microsoft.Office.Interop.Outlook
 
 
     ''' <summary>
+    ''' An attachment returned by Attachments.Item/Add.
+    ''' </summary>
+    Public Interface Attachment
+    End Interface
+
+
+    ''' <summary>
+    ''' Plain creatable class (no COM activation): Outlook is not available here, so CreateItem reports it.
+    ''' </summary>
+    Public Class Application
+        Implements _Application
+
+        Public Function CreateItem(ItemType As OlItemType) As Object Implements _Application.CreateItem
+            Throw New PlatformNotSupportedException("Microsoft Outlook no está disponible en este equipo.")
+        End Function
+    End Class
+
+
+    ''' <summary>
     ''' The values are Outlook's own item-type constants, so they must not be renumbered.
     ''' </summary>
     Public Enum OlItemType As Integer

@@ -1,0 +1,21 @@
+Public Class LicenseRefusalTests
+    Implements IClassFixture(Of LicenseServerFixture)
+
+    Private Const Key As String = "AAAA-BBBB-CCCC-DDDD"
+
+    <Fact>
+    Public Sub LicenseKey_IsRefusedByTheLicenseService()
+        Dim proxy As New CLS_LicenseServiceProxy
+        Assert.Equal(CLS_LicenseServiceProxy.eActiveService.Minetra_Com_Mx, proxy.LicenseServiceActive())
+        Assert.Null(proxy.GetLicense(Key))
+        Assert.False(String.IsNullOrEmpty(proxy.VerifyLicenseExpiration(Key)))
+    End Sub
+
+    <Fact>
+    Public Sub ProgramKey_IsRefusedByTheLicenciasService()
+        Dim proxy As New CLS_LicenciasProxy
+        Assert.Contains(Key, proxy.ProgramSerialKeyIsValidForRegister("ServerZero", Key))
+        Assert.Null(proxy.GetProgramSerialKeyByPcMac("L", "ServerZero", "02FC00000001"))
+        Assert.False(String.IsNullOrEmpty(proxy.RegisterProgramSerialKey("L", "ServerZero", Key, "02FC00000001")))
+    End Sub
+End Class

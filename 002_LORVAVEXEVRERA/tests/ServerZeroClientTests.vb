@@ -1,0 +1,56 @@
+Imports System.Collections.Concurrent
+Imports System.Net
+Imports System.Net.Sockets
+Imports LORVAVEX.EVRERA.BusinessLayer
+Imports LORVAVEX.EVRERA.TcpSocket
+
+Public Class ServerZeroClientTests
+
+    <Fact>
+    Public Sub Client_RegistersAnswersRequestsAndGetsMonitoring()
+        Dim probe As New TcpListener(IPAddress.Loopback, 0)
+        probe.Start() : Dim port = CType(probe.LocalEndpoint, IPEndPoint).Port : probe.Stop()
+
+        Dim received As New BlockingCollection(Of CLS_ServerZeroClient.MessageType)
+        Dim connected As CLS_ConnectedClient = Nothing
+        Dim server As New CLS_Server()
+        AddHandler server.SocketAccepted, Sub(sender, e)
+                                              connected = New CLS_ConnectedClient(e.AcceptedClient)
+                                              AddHandler connected.OnReceive, Sub(c, msg) received.Add(CType(CLS_Json.DeserializeObject(msg, GetType(CLS_ServerZeroClient.MessageType)), CLS_ServerZeroClient.MessageType))
+                                          End Sub
+        server.Start(port)
+        Assert.True(server.Listening)
+
+        Dim client As New CLS_ServerZeroClient(New CLS_ServerZeroClient.Client_Info With {.Id = "id-1", .Module = "Pruebas", .Name = "Cliente"})
+        Dim monitoring As New BlockingCollection(Of Boolean)
+        AddHandler client.OnResquest, Sub(sender, request)
+                                          sender.SendResponse(New CLS_ServerZeroClient.Response(request.Id) With {.OK = True, .Description = "eco " & request.Data})
+                                      End Sub
+        AddHandler client.OnMonitoring, Sub(e) monitoring.Add(e.IsMonitoring)
+        Try
+            client.Connect("127.0.0.1", port, 200)
+            Dim register As CLS_ServerZeroClient.MessageType = Nothing
+            Assert.True(received.TryTake(register, 5000))
+            Assert.Equal(CLS_ServerZeroClient.eMessageType.RegisterApplication, register.Type)
+            Assert.Equal("Cliente", CType(CLS_Json.DeserializeObject(register.Data, GetType(CLS_ServerZeroClient.Client_Info)), CLS_ServerZeroClient.Client_Info).Name)
+
+            Dim request As New CLS_ServerZeroClient.Request With {.ResquestType = CLS_ServerZeroClient.eRequestType.TEST_CLIENT, .Data = "hola"}
+            connected.Send(CLS_Json.SerializeObject(New CLS_ServerZeroClient.MessageType With {.Type = CLS_ServerZeroClient.eMessageType.Request, .Data = CLS_Json.SerializeObject(request)}))
+            Dim answer As CLS_ServerZeroClient.MessageType = Nothing
+            Assert.True(received.TryTake(answer, 5000))
+            Assert.Equal(CLS_ServerZeroClient.eMessageType.Response, answer.Type)
+            Dim response = CType(CLS_Json.DeserializeObject(answer.Data, GetType(CLS_ServerZeroClient.Response)), CLS_ServerZeroClient.Response)
+            Assert.Equal(request.Id, response.RequestId)
+            Assert.Equal("eco hola", response.Description)
+
+            connected.Send(CLS_Json.SerializeObject(New CLS_ServerZeroClient.MessageType With {.Type = CLS_ServerZeroClient.eMessageType.MonitoringStatus, .Data = CLS_Json.SerializeObject(New CLS_ServerZeroClient.MonitoringStatus With {.IsMonitoring = True})}))
+            Dim isMonitoring As Boolean
+            Assert.True(monitoring.TryTake(isMonitoring, 5000))
+            Assert.True(isMonitoring)
+        Finally
+            client.Disconnect()
+            server.Stop()
+        End Try
+    End Sub
+
+End Class
