@@ -7,7 +7,7 @@ Imports LORVAVEX.EVRERA.TcpSocket
 Public Class ServerZeroClientTests
 
     <Fact>
-    Public Sub Client_RegistersAnswersRequestsAndGetsMonitoring()
+    Public Sub Client_ReconnectsRegistersAnswersRequestsAndGetsMonitoring()
         Dim probe As New TcpListener(IPAddress.Loopback, 0)
         probe.Start() : Dim port = CType(probe.LocalEndpoint, IPEndPoint).Port : probe.Stop()
 
@@ -18,17 +18,24 @@ Public Class ServerZeroClientTests
                                               connected = New CLS_ConnectedClient(e.AcceptedClient)
                                               AddHandler connected.OnReceive, Sub(c, msg) received.Add(CType(CLS_Json.DeserializeObject(msg, GetType(CLS_ServerZeroClient.MessageType)), CLS_ServerZeroClient.MessageType))
                                           End Sub
-        server.Start(port)
-        Assert.True(server.Listening)
-
         Dim client As New CLS_ServerZeroClient(New CLS_ServerZeroClient.Client_Info With {.Id = "id-1", .Module = "Pruebas", .Name = "Cliente"})
         Dim monitoring As New BlockingCollection(Of Boolean)
         AddHandler client.OnResquest, Sub(sender, request)
                                           sender.SendResponse(New CLS_ServerZeroClient.Response(request.Id) With {.OK = True, .Description = "eco " & request.Data})
                                       End Sub
         AddHandler client.OnMonitoring, Sub(e) monitoring.Add(e.IsMonitoring)
+        Dim connections As New BlockingCollection(Of Boolean)
+        AddHandler client.OnServerZeroConnection, Sub(e) connections.Add(e.IsConnected)
         Try
+            ' The client starts first: it reports the failure once and keeps retrying until the server listens.
             client.Connect("127.0.0.1", port, 200)
+            Dim isConnected As Boolean
+            Assert.True(connections.TryTake(isConnected, 5000))
+            Assert.False(isConnected)
+            server.Start(port)
+            Assert.True(server.Listening)
+            Assert.True(connections.TryTake(isConnected, 5000))
+            Assert.True(isConnected)
             Dim register As CLS_ServerZeroClient.MessageType = Nothing
             Assert.True(received.TryTake(register, 5000))
             Assert.Equal(CLS_ServerZeroClient.eMessageType.RegisterApplication, register.Type)

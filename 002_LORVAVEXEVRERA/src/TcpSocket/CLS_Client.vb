@@ -21,8 +21,7 @@ Namespace TcpSocket
         Private ReadOnly sync As New Object
         Private tcp As TcpClient
         Private writer As StreamWriter
-        Private worker As Thread
-        Private stopRequested As Boolean
+        Private generation As Integer ' each Connect starts a new one; Disconnect ends the current one
 
         Public ReadOnly Property Connecting As Boolean
 
@@ -32,13 +31,13 @@ Namespace TcpSocket
         ''' </summary>
         Public Sub Connect(HostName As String, Port As Integer, ReconnectionTime As Integer)
             Disconnect()
-            stopRequested = False
-            worker = New Thread(Sub() Run(HostName, Port, Math.Max(10, ReconnectionTime))) With {.IsBackground = True}
+            Dim gen = Interlocked.Increment(generation)
+            Dim worker As New Thread(Sub() Run(HostName, Port, Math.Max(10, ReconnectionTime), gen)) With {.IsBackground = True}
             worker.Start()
         End Sub
 
         Public Sub Disconnect()
-            stopRequested = True
+            Interlocked.Increment(generation)
             CloseConnection()
         End Sub
 
@@ -50,9 +49,9 @@ Namespace TcpSocket
             End SyncLock
         End Sub
 
-        Private Sub Run(HostName As String, Port As Integer, ReconnectionTime As Integer)
+        Private Sub Run(HostName As String, Port As Integer, ReconnectionTime As Integer, gen As Integer)
             Dim reportedDown As Boolean = False
-            Do Until stopRequested
+            Do While gen = generation
                 Dim wasConnected As Boolean = False
                 Try
                     _Connecting = True
@@ -60,6 +59,7 @@ Namespace TcpSocket
                     client.Connect(HostName, Port)
                     Dim stream = client.GetStream()
                     SyncLock sync
+                        If gen <> generation Then client.Close() : Exit Do
                         tcp = client
                         writer = New StreamWriter(stream, New UTF8Encoding(False))
                     End SyncLock
@@ -75,14 +75,14 @@ Namespace TcpSocket
                     Throw New IOException("El servidor cerró la conexión.")
                 Catch ex As Exception
                     _Connecting = False
-                    CloseConnection()
+                    If gen = generation Then CloseConnection() ' a stale run's socket was closed by Disconnect
                     ' A failure is reported once; the retries that follow stay quiet until the next connection.
-                    If Not stopRequested AndAlso (wasConnected OrElse Not reportedDown) Then
+                    If gen = generation AndAlso (wasConnected OrElse Not reportedDown) Then
                         reportedDown = True
                         RaiseEvent OnServerConnection(Me, New ServerConnectionEventArgs With {.IsConnected = False, .Message = ex.Message})
                     End If
                 End Try
-                If Not stopRequested Then Thread.Sleep(ReconnectionTime)
+                If gen = generation Then Thread.Sleep(ReconnectionTime)
             Loop
         End Sub
 

@@ -13,7 +13,10 @@ namespace ServerZero.Controls
         #region Propiedades
 
         public string DisplayText { get; set; }
-        public string SelectedTaskKey { get; set; }
+        // Never null: a null could not be written back through the data binding to a schedule's
+        // TaskKey, and the failed validation would keep the window from closing.
+        public string SelectedTaskKey { get => selectedTaskKey ?? string.Empty; set => selectedTaskKey = value; }
+        private string selectedTaskKey;
 
         #endregion Propiedades
 

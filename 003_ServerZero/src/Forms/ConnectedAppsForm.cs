@@ -45,8 +45,8 @@ namespace ServerZero.Forms
             AppsgridView.OptionsBehavior.Editable = false;
             AppsgridView.OptionsView.ShowGroupPanel = false;
             int Index = 0;
-            foreach (var Column in new[] { "Alias", "Name", "Module", "Description", "EndPoint", "Id" })
-                AppsgridView.Columns.Add(new GridColumn { Caption = Column == "Name" ? "Nombre" : Column == "Module" ? "Módulo" : Column == "Description" ? "Descripción" : Column, FieldName = Column, Visible = true, VisibleIndex = Index++ });
+            foreach (var (Field, Caption) in new[] { ("Alias", "Alias"), ("Name", "Nombre"), ("Module", "Módulo"), ("Description", "Descripción"), ("EndPoint", "Dirección"), ("Id", "Id") })
+                AppsgridView.Columns.Add(new GridColumn { Caption = Caption, FieldName = Field, Visible = true, VisibleIndex = Index++ });
             Controls.Add(AppsgridControl);
             AppsgridControl.BringToFront();
             ClientSize = new System.Drawing.Size(784, 400);

@@ -12,7 +12,7 @@ namespace ServerZero.Forms
     public class GeneralConfigForm : BaseForms.xDefaultDialogForm
     {
         private CLS_Configuration_BAL ConfigurationBal;
-        public CLS_GeneralConfig_Info GeneralConfigInfo { get; set; }
+        private CLS_GeneralConfig_Info GeneralConfigInfo;
 
         private SpinEdit ServicePortspinEdit;
         private TextEdit ClientHostNametextEdit;
@@ -40,8 +40,7 @@ namespace ServerZero.Forms
         {
             try
             {
-                if (GeneralConfigInfo == null)
-                    GeneralConfigInfo = ConfigurationBal.GetEntityGeneralConfig() ?? new CLS_GeneralConfig_Info { ServicePort = 3578, ClientPort = 3578 };
+                GeneralConfigInfo = ConfigurationBal.GetEntityGeneralConfig() ?? new CLS_GeneralConfig_Info { ServicePort = 3578, ClientPort = 3578 };
                 ServicePortspinEdit.Value = GeneralConfigInfo.ServicePort;
                 ClientHostNametextEdit.Text = GeneralConfigInfo.ClientHostName;
                 ClientPortspinEdit.Value = GeneralConfigInfo.ClientPort;

@@ -28,7 +28,11 @@ namespace ServerZero.Forms.BaseForms
             Buttons.Controls.AddRange(new Control[] { CancelarsimpleButton, AceptarsimpleButton });
             Controls.Add(Buttons);
             Controls.Add(FieldstableLayoutPanel);
+            // Docking order: ribbon on top, status bar at the very bottom, the buttons above it.
+            Buttons.BringToFront();
             FieldstableLayoutPanel.BringToFront();
+            // A dialog's ribbon has no pages, so it keeps only its top strip (as in ScheduleTaskForm).
+            ribbonControl1.Height = 58;
             CancelButton = CancelarsimpleButton;
             FormBorderStyle = FormBorderStyle.FixedDialog;
             MaximizeBox = false;
