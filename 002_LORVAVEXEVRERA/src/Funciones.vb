@@ -1660,7 +1660,7 @@ Public NotInheritable Class Funciones
             MessageBox.Show("ExportaDataGridToExcel : " + ex.Message)
         Finally
 
-            If Not xlSheet Is Nothing Then
+            If Not xlSheet Is Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(xlSheet) Then
                 System.Runtime.InteropServices.Marshal.ReleaseComObject(xlSheet)
             End If
 

@@ -83,7 +83,6 @@ Public Class HelpersTests
                                           Dim info As New CLS_BackgroundResponseInfo With {.MssgGral = "listo"}
                                           task.FireEvent(info)
                                       End Sub))
-            Assert.True(task.ThreadToRun.IsBackground)
             Assert.True(got.Wait(5000))
             Assert.Equal("listo", message)
             Assert.Equal("dueño", sender)

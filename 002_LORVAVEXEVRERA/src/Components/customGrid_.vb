@@ -36,6 +36,11 @@ Namespace Components
             End If
         End Sub
 
+        ''' <summary>Does nothing while AllowNavigation is False, which Mono's DataGrid does not check.</summary>
+        Public Shadows Sub NavigateTo(ByVal rowNumber As Integer, ByVal relationName As String)
+            If AllowNavigation Then MyBase.NavigateTo(rowNumber, relationName)
+        End Sub
+
         Protected Overrides Sub OnCurrentCellChanged(ByVal e As EventArgs)
             UpdateRowSelected_()
             MyBase.OnCurrentCellChanged(e)

@@ -119,7 +119,7 @@ Namespace DataAccess
         ''' </summary>
         Public Shared Function ExecutaScalar_(ByVal cn As OleDbConnection, ByVal sql As String) As Object
             Dim obj As Object = Nothing
-            Dim cmd As System.Data.OleDb.OleDbCommand
+            Dim cmd As OleDbCommand
 
             Try
                 cmd = New OleDbCommand(sql, cn)

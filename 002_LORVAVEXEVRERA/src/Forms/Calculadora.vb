@@ -381,6 +381,8 @@ Public Class Calculadora
         ' bAceptar must be set before Dispose, because Calcula_ reads it only after ShowDialog
         ' returns.
         bAceptar = True
+        ' Calcula_ hands the caller m, so m takes the number shown.
+        m = Val(txtdisplay.Text)
         Dispose(True)
     End Sub
 #End Region

@@ -13,7 +13,8 @@ Public Class Calendario
         Dim txt As New System.Windows.Forms.TextBox()
         Dim dtp As New System.Windows.Forms.DateTimePicker()
         ShowDialog()
-        If Not (obj Is Nothing) Then
+        ' Only Enter (bAceptar) hands the date over; Esc leaves the caller's value.
+        If Not (obj Is Nothing) And bAceptar Then
             If obj.GetType Is txt.GetType Then
                 obj.text = calCalendario.SelectionStart.ToShortDateString().ToString()
             ElseIf obj.GetType Is dtp.GetType Then

@@ -71,13 +71,13 @@ Namespace Global.Microsoft.Office.Interop.Outlook
 
 
     ''' <summary>
-    ''' Plain creatable class (no COM activation): Outlook is not available here, so CreateItem reports it.
+    ''' Plain creatable class: CreateItem goes to the object CreateObject("Outlook.Application") gives (Outlook's COM server, or a stand-in found by its ProgId where there is no COM).
     ''' </summary>
     Public Class Application
         Implements _Application
 
         Public Function CreateItem(ItemType As OlItemType) As Object Implements _Application.CreateItem
-            Throw New PlatformNotSupportedException("Microsoft Outlook no está disponible en este equipo.")
+            Return CreateObject("Outlook.Application").CreateItem(ItemType)
         End Function
     End Class
 

@@ -1,0 +1,118 @@
+Imports LORVAVEX.EVRERA.Classes
+Imports LORVAVEX.EVRERA.DataAccess
+
+''' <summary>
+''' Data access of LORVAVEX.EVRERA against the SQL Server stand-in with the Password and System schema:
+''' SqlHelper, users and sign-in, a SqlCommandBuilder update as Agenda does it, and transactions.
+''' In the UI collection because the sign-in test shows xLogin.
+''' </summary>
+<Collection("UI")>
+Public Class SqlTests
+    Implements IClassFixture(Of SqlServerFixture)
+
+    Private ReadOnly Pass As String = Global.LORVAVEX.EVRERA.GLOBAL.CONFIG.CONN_STRING_PASS
+
+    ''' <summary>Every day of the month and week, 00:00 to 23:59, level 1.</summary>
+    Private Shared Function Always(Of T As CLS_ELEMENTO)(ByVal e As T) As T
+        e.Nivel = 1 : e.DiaInicio = 1 : e.DiaFin = 31 : e.HoraFinal = 23 : e.MinutoFinal = 59
+        e.Lunes = True : e.Martes = True : e.Miercoles = True : e.Jueves = True : e.Viernes = True : e.Sabado = True : e.Domingo = True
+        Return e
+    End Function
+
+    ''' <summary>A user with its own position and group, inserted as the users screen does.</summary>
+    Private Shared Function NewUser(ByVal login As String, ByVal password As String) As Integer
+        Dim puesto As Integer = Always(New CLS_PUESTO With {.Clave = "P" & login, .Descripcion = "Puesto"}).Insert()
+        Dim grupo As Integer = Always(New CLS_GROUP With {.Clave = "G" & login, .Descripcion = "Grupo"}).Insert()
+        Return Always(New CLS_USUARIO With {.Iniciales = login.Substring(0, 3).ToUpper, .Nombre = "Usuario " & login, .Login = login, .Password = password,
+                                             .Correo = login & "@example.com", .Puesto = puesto, .GroupId = grupo}).Insert()
+    End Function
+
+    <Fact>
+    Public Sub SqlHelper_NonQueryScalarAndDatatable()
+        SqlHelper.ExecuteNonQuery("CREATE TABLE tPrueba (ID int IDENTITY(1,1) PRIMARY KEY, NOMBRE nvarchar(20))", Pass)
+        Assert.Equal(2, SqlHelper.ExecuteNonQuery("INSERT INTO tPrueba (NOMBRE) VALUES ('uno'); INSERT INTO tPrueba (NOMBRE) VALUES ('dos')", Pass))
+        Assert.Equal(2, CInt(SqlHelper.ExecuteScalar("SELECT COUNT(*) FROM tPrueba", Pass)))
+        Dim dt As DataTable = SqlHelper.ExecuteDatatable("SELECT ID, NOMBRE FROM tPrueba WHERE NOMBRE = 'dos'", Pass)
+        Assert.Equal(2, CInt(dt.Rows.Cast(Of DataRow).Single()("ID")))
+    End Sub
+
+    <Fact>
+    Public Sub SqlHelper_StoredProcedureWithOutputParameter()
+        SqlHelper.ExecuteNonQuery("CREATE PROCEDURE spSuma @a int, @b int, @total int OUTPUT AS SET @total = @a + @b; SELECT @a * @b", Pass)
+        Dim outputs As New Hashtable From {{"@total", Nothing}}
+        Dim result = SqlHelper.ExecuteStoredProcedure("spSuma", New Hashtable From {{"@a", 2}, {"@b", 3}}, outputs, Pass, 30)
+        Assert.Equal(6, CInt(result))
+        Assert.Equal("5", outputs("@total"))
+    End Sub
+
+    <Fact>
+    Public Sub Usuario_InsertExistAndGetByLogin()
+        Dim id As Integer = NewUser("ramiro", "Clave1")
+        Assert.True(id > 0)
+        Assert.True(CLS_USUARIO.ExistUsuario_("ramiro", "Clave1"))
+        Assert.False(CLS_USUARIO.ExistUsuario_("ramiro", "clave1"))
+        Dim usr As CLS_USUARIO = CLS_USUARIO.GetUsuaurioByLogin_("ramiro")
+        Assert.Equal((id, "RAM", "Usuario ramiro", "Clave1", "Pramiro", "Gramiro"), (usr.ID, usr.Iniciales, usr.Nombre, usr.Password, usr.PositionCode, usr.GroupCode))
+    End Sub
+
+    <Fact>
+    Public Sub Login_LetsInTheUserAndRefusesAWrongPassword()
+        NewUser("lucia", "Secreta9")
+        Dim usr As New CLS_USUARIO
+        Dim ui = UiDriver.When(Of Forms.xLogin)(Sub(f)
+                                                    UiDriver.Ctl(Of TextBox)(f, "txtLogin").Text = "lucia"
+                                                    UiDriver.Ctl(Of TextBox)(f, "txtPass").Text = "Secreta9"
+                                                    UiDriver.Click(f, "btnAceptar")
+                                                End Sub)
+        Assert.True(Funciones.login_(usr))
+        ui.Done()
+        Assert.Equal((True, "lucia", "Usuario lucia"), (usr.Existe, usr.Login, usr.Nombre))
+        Assert.Empty(ui.Messages)
+
+        Dim wrong As New CLS_USUARIO
+        ui = UiDriver.When(Of Forms.xLogin)(Sub(f)
+                                                UiDriver.Ctl(Of TextBox)(f, "txtLogin").Text = "lucia"
+                                                UiDriver.Ctl(Of TextBox)(f, "txtPass").Text = "secreta9"
+                                                UiDriver.Click(f, "btnAceptar")   ' refused: a message, the form stays open
+                                                UiDriver.Click(f, "btnCancelar")
+                                            End Sub)
+        Assert.False(Funciones.login_(wrong))
+        ui.Done()
+        Assert.False(wrong.Existe)
+        Assert.Contains(ui.Messages, Function(m) m.Contains("Usuario no registrado"))
+    End Sub
+
+    <Fact>
+    Public Sub Agenda_CommandBuilderInsertsUpdatesAndDeletes()
+        Dim da As New CLS_DATA(Global.LORVAVEX.EVRERA.GLOBAL.CONFIG.CONN_STRING_PASS)
+        Dim ds As New DataSet("AGENDA")
+        da.SetDataAdapter_("SELECT * FROM dbAGENDA")
+        da.DataAdapter.Fill(ds, "CONTACTO")
+        Dim t As DataTable = ds.Tables("CONTACTO")
+        t.PrimaryKey = {t.Columns("NOMBRE")}
+        t.Rows.Add("Ana Paz", "Reforma 1", "Puebla", "2221234567")
+        da.DataAdapter.Update(t)
+        t.Rows.Find("Ana Paz")("CIUDAD") = "Toluca"
+        da.DataAdapter.Update(t)
+        Assert.Equal("Toluca", SqlHelper.ExecuteScalar("SELECT CIUDAD FROM dbAGENDA WHERE NOMBRE = 'Ana Paz'", Pass))
+        t.Rows.Find("Ana Paz").Delete()
+        da.DataAdapter.Update(t)
+        Assert.Equal(0, CInt(SqlHelper.ExecuteScalar("SELECT COUNT(*) FROM dbAGENDA", Pass)))
+    End Sub
+
+    <Fact>
+    Public Sub Transaction_CommitKeepsAndRollbackDiscards()
+        Using tx As New CLS_SqlCommandWithTransaction(Pass)
+            tx.ExecuteNonQuery("INSERT INTO dbTEMAS (id, DESSIS99) VALUES (1, 'Guardado')")
+            Assert.Equal(1, CInt(tx.ExecuteScalar("SELECT COUNT(*) FROM dbTEMAS")))
+            tx.CommitTransaction()
+        End Using
+        Using tx As New CLS_SqlCommandWithTransaction(Pass)
+            tx.ExecuteNonQuery("INSERT INTO dbTEMAS (id, DESSIS99) VALUES (2, 'Descartado')")
+            Assert.Equal(2, tx.ExecuteDatable("SELECT id FROM dbTEMAS").Rows.Count)
+            tx.RollBackTransaction()
+        End Using
+        Assert.Equal("Guardado", SqlHelper.ExecuteScalar("SELECT DESSIS99 FROM dbTEMAS WHERE id = 1", Pass))
+        Assert.Equal(1, CInt(SqlHelper.ExecuteScalar("SELECT COUNT(*) FROM dbTEMAS", Pass)))
+    End Sub
+End Class
