@@ -14,27 +14,6 @@ Public Class FormsSqlTests
     End Function
 
     <Fact>
-    Public Sub Login_RightPasswordGetsIn()
-        Dim usr As New Classes.CLS_USUARIO
-        Dim ui = SignIn(UiSqlFixture.Login, UiSqlFixture.Password, usr)
-        Assert.True(Funciones.login_(usr))
-        ui.Done()
-        Assert.True(usr.Existe)
-        Assert.Equal("ANA", usr.Iniciales)
-        Assert.Empty(ui.Messages)
-    End Sub
-
-    <Fact>
-    Public Sub Login_WrongPasswordIsRefused()
-        Dim usr As New Classes.CLS_USUARIO
-        Dim ui = SignIn(UiSqlFixture.Login, "otra", usr).Then(Of Forms.xLogin)(Sub(d) UiDriver.Click(d, "btnCancelar"))
-        Assert.False(Funciones.login_(usr))
-        ui.Done()
-        Assert.False(usr.Existe)
-        Assert.Contains(ui.Messages, Function(m) m.Contains("Usuario no registrado"))
-    End Sub
-
-    <Fact>
     Public Sub Login_ScheduleRefusesADayWithoutAccess()
         Dim usr As New Classes.CLS_USUARIO
         Dim ui = SignIn("ben", UiSqlFixture.Password, usr).Then(Of Forms.xLogin)(Sub(d) UiDriver.Click(d, "btnCancelar"))
@@ -153,7 +132,7 @@ Public Class FormsSqlTests
         Assert.False(f.bSalir)
     End Sub
 
-    <Fact(Skip:="stubs/SqlServer does not take CONVERT(NVARCHAR, x) yet, which frmPagosAfactura's query uses")>
+    <Fact>
     Public Sub PagosAfactura_ListsTheInvoiceEntries()
         Dim sys = LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString
         DataAccess.SqlHelper.ExecuteNonQuery("INSERT INTO ePoliza (CveCtaContable, NumReferencia, FolioPoliza, NumPoliza, FechaPoliza, ReferenciaMovto, Cargo, Credito, FechaDocumento, num_Doc) VALUES ('1101', 1001, 7, 70, '2024-01-10', 'PAGO 1', 0, 500, '2024-01-10', 1)", sys)

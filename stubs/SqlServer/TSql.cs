@@ -289,6 +289,15 @@ static class TSql
             else if (k.Is("COLLATE") && i + 1 < t.Count)
                 t[i + 1] = new Tok(TK.Word, t[i + 1].T.Contains("_CS_", StringComparison.OrdinalIgnoreCase) ? "BINARY" : "NOCASE");
             else if (k.Is("dateadd") && TruncDay(t, i)) { }
+            else if (k.Is("CONVERT") && i + 1 < t.Count && t[i + 1].IsSym("(") && t.FindIndex(i + 2, x => x.IsSym(",")) is int c and > 0)
+            {   // CONVERT(type, x) -> CAST(x AS type); text types become TEXT
+                int e = Close(t, i + 1);
+                string type = Join(t.GetRange(i + 2, c - i - 2));
+                if (type.Contains("CHAR", StringComparison.OrdinalIgnoreCase)) type = "TEXT";
+                var expr = t.GetRange(c + 1, e - c - 1);
+                t.RemoveRange(i, e - i + 1);
+                t.InsertRange(i, new[] { new Tok(TK.Word, "CAST"), new Tok(TK.Sym, "(") }.Concat(expr).Concat(new[] { new Tok(TK.Raw, " AS " + type), new Tok(TK.Sym, ")") }));
+            }
         }
         // TOP n / TOP (n) -> LIMIT n at the end of that SELECT
         for (int i = 0; i < t.Count; i++)
