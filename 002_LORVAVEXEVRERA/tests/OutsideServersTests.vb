@@ -151,10 +151,31 @@ Public Class OutsideServersTests
 
     <Fact>
     Public Sub Email_PerformMailTo()
-        ' Mono 6.8 on Linux starts no program for a mailto: link (not even an xdg-open on the PATH): the code
-        ' reports the runtime's refusal with its own message.
-        Dim ex = Assert.ThrowsAny(Of Exception)(Function() BusinessLayer.CLS_Email.PerformMailTo("ana@corp.local", "Hola", "Saludos"))
-        Assert.Equal("CLS_Email.PerformMailTo: Cannot find the specified file", ex.Message)
+        ' xdg-open (Debian's xdg-utils) hands the link to the mail client registered in stubs/MailClient, which
+        ' writes the new message as a draft.
+        Dim client = Path.Combine(Repo, "stubs", "MailClient")
+        Dim drafts = Path.Combine(_dir, "drafts")
+        Dim env As New Dictionary(Of String, String) From {{"PATH", client & ":" & Environment.GetEnvironmentVariable("PATH")},
+            {"XDG_DATA_DIRS", client}, {"XDG_DATA_HOME", _dir}, {"XDG_CONFIG_HOME", _dir}, {"MAIL_CLIENT_DRAFTS", drafts}}
+        Dim saved = env.Keys.ToDictionary(Function(k) k, Function(k) Environment.GetEnvironmentVariable(k))
+        Try
+            For Each kv In env
+                Environment.SetEnvironmentVariable(kv.Key, kv.Value)
+            Next
+            Assert.True(BusinessLayer.CLS_Email.PerformMailTo("ana@corp.local", "Hola equipo", "Saludos"))
+        Finally
+            For Each kv In saved
+                Environment.SetEnvironmentVariable(kv.Key, kv.Value)
+            Next
+        End Try
+        Dim draft = Path.Combine(drafts, "1.eml")
+        For i = 1 To 100
+            If IO.File.Exists(draft) Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+        Dim text = IO.File.ReadAllText(draft)
+        Assert.Contains("To: ana@corp.local" & vbLf & "Subject: Hola equipo" & vbLf, text)
+        Assert.EndsWith(vbLf & vbLf & "Saludos" & vbLf, text)
     End Sub
 
     <Fact>
