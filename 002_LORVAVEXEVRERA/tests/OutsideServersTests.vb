@@ -29,9 +29,9 @@ Public Class OutsideServersTests
         Return port
     End Function
 
-    ''' <summary>Starts /usr/bin/python3 with args and waits until port takes connections.</summary>
+    ''' <summary>Starts python3 with args and waits until port takes connections.</summary>
     Private Sub StartServer(ByVal port As Integer, ByVal args As String, Optional ByVal pythonPath As String = "")
-        Dim psi As New ProcessStartInfo("/usr/bin/python3", args) With {.UseShellExecute = False, .WorkingDirectory = _dir}
+        Dim psi As New ProcessStartInfo("python3", args) With {.UseShellExecute = False, .WorkingDirectory = _dir}
         psi.EnvironmentVariables("PYTHONPATH") = pythonPath
         _servers.Add(Process.Start(psi))
         For i = 1 To 100
@@ -398,7 +398,7 @@ Public Class OutsideServersTests
         Dim bin = AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar)
         Dim log = Path.Combine(bin, "AgendaActividades.log")
         IO.File.Delete(log)
-        Dim host = Process.Start(New ProcessStartInfo("/usr/bin/mono", $"""{Path.Combine(bin, "ToolbarHost.exe")}"" 7 jperez") With {.UseShellExecute = False})
+        Dim host = Process.Start(New ProcessStartInfo("mono", $"""{Path.Combine(bin, "ToolbarHost.exe")}"" 7 jperez") With {.UseShellExecute = False})
         Assert.True(host.WaitForExit(60000))
         Assert.EndsWith("AgendaActividades.exe started in " & bin & " with 2 argument(s): 7 jperez", IO.File.ReadAllText(log).Trim)
     End Sub
