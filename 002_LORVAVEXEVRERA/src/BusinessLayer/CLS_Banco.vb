@@ -53,9 +53,8 @@ Public Class CLS_Banco
             suma += Val(productos(j))
         Next
 
-        'Obtengo el dígito verificador correcto, el cual es el dígito menos significativo de la sumatoria anterior,
+        'Obtengo el dígito verificador correcto, el cual completa la sumatoria anterior a la siguiente decena,
         'de esta manera se garantiza que los dígitos verificadores sean dígitos
-        ' The check digit completes the sum to the next multiple of 10 (the CLABE rule).
         Return (10 - suma Mod 10) Mod 10
     End Function
 

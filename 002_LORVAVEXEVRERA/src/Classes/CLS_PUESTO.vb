@@ -191,7 +191,7 @@ Partial Public Class CLS_PUESTO
         Dim dtResult As DataTable = Nothing
 
         Try
-            ' [GLOBAL].LoadFromDbMinetra chooses the corporate or local database. On error a
+            ' GLOBAL.LoadFromDbMinetra chooses the corporate or local database. On error a
             ' message is shown and Nothing is returned.
             If [GLOBAL].LoadFromDbMinetra Then
                 dtResult = GetAllPuestosDbMinetra()
