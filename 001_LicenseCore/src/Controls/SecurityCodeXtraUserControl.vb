@@ -88,7 +88,7 @@ Public Class SecurityCodeXtraUserControl
             If Me.DataIsValid() Then
                 ' Saves the LicenseInfo values, not the editor text, so it relies on the commit
                 ' above. The secret question and answer editors are hidden and never read.
-                If Not Me.LicenseServiceProxy.SaveSecurityInfo(Me.LicenseInfo.Id, Me.LicenseInfo.SecurityCode, Me.LicenseInfo.Email, "", "") Then Throw New Exception("El servicio de licenciamiento no guardó el código de seguridad.")
+                Me.LicenseServiceProxy.SaveSecurityInfo(Me.LicenseInfo.Id, Me.LicenseInfo.SecurityCode, Me.LicenseInfo.Email, "", "")
                 Return True
             End If
         Catch ex As Exception

@@ -53,7 +53,7 @@ Public Class xCNC170010
 
             ' Only a successful call reaches the OK result and Close; if it throws, the form stays
             ' open and shows the error.
-            If Not LicenseServiceProxy.RecoverSecurityCode(LicenseInfo.Id) Then Throw New Exception("El servicio de licenciamiento no envió el código de seguridad.")
+            LicenseServiceProxy.RecoverSecurityCode(LicenseInfo.Id)
 
             MessageBox.Show(String.Format("Codigo de seguridad enviado por correo electrónico a: [{0}]", LicenseInfo.Email), "Información", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Me.DialogResult = Windows.Forms.DialogResult.OK
