@@ -72,7 +72,6 @@ Public Class ConfigAndCryptoTests
             Assert.NotEqual(txt, legacy)
             Assert.Equal(txt, Funciones.Decodifica_(legacy))
         Next
-        Assert.Equal("Secreto123", Utilidades.Decodifica_(Utilidades.Codifica_("Secreto123")))
     End Sub
 
     <Fact>

@@ -96,7 +96,7 @@ Public Class CTRL_TOOLHERRAMIENTAS
                     Frm2.ShowDialog()
 
                 Case 6
-                    Funciones.ChPass_(gUsuario)
+                    ChPass_(gUsuario)
 
                 Case 7
                     startNewAgenda()
@@ -116,7 +116,7 @@ Public Class CTRL_TOOLHERRAMIENTAS
 
     Private Sub verificaMensajes_()
 
-        Dim Result As Integer = Funciones.CheckNewMessage_(CStr(gUsuario.ID))
+        Dim Result As Integer = CheckNewMessage_(CStr(gUsuario.ID))
 
         If Result > 0 Then
         Else
@@ -140,16 +140,16 @@ Public Class CTRL_TOOLHERRAMIENTAS
         bResult = True
 
 
-        If System.IO.File.Exists(Funciones.mod_path_(camino) + "AgendaActividades.exe") Then
+        If System.IO.File.Exists(mod_path_(camino) + "AgendaActividades.exe") Then
 
             startInfo = New ProcessStartInfo()
             newProcess = New Process()
 
             ' The launch is logged before the process starts.
-            Funciones.push_bitacora_(gUsuario, "Agenda de Actividades", 3)
+            push_bitacora_(gUsuario, "Agenda de Actividades", 3)
 
             'se invoca a la applicación de: ProcessStartInfo
-            startInfo.FileName = Funciones.mod_path_(camino) & "AgendaActividades.exe"
+            startInfo.FileName = mod_path_(camino) & "AgendaActividades.exe"
             startInfo.WorkingDirectory = camino
 
             startInfo.Arguments = gUsuario.ID & " " & gUsuario.Login
