@@ -1,7 +1,6 @@
 using LORVAVEX.EVRERA.DataAccess;
 using ServerZeroCore.BusinessLayer;
 using System.Data;
-using System.IO;
 using System.Linq;
 using Xunit;
 
@@ -16,10 +15,8 @@ namespace ServerZeroCore.Tests
         [Fact]
         public void DataBases_AreListed_AndAnExistingOneIsToldFromAMissingOne()
         {
-            string sqlServer = Path.Combine(StandIn.Stubs, "SqlServer", "bin", "Debug", "net10.0", "SqlServer.dll");
-            Assert.True(File.Exists(sqlServer), "Build the SQL Server stand-in first: dotnet build stubs/SqlServer/SqlServer.csproj");
             using (new System.Transactions.TransactionScope(System.Transactions.TransactionScopeOption.Suppress)) // no ambient transaction left by an earlier test
-            using (var sql = new StandIn("dotnet", $"\"{sqlServer}\" {{port}} {{folder}}"))
+            using (var sql = new SqlServerStandIn())
             {
                 string server = $"127.0.0.1,{sql.Port}";
                 SqlHelper.CreateDatabase(server, "sa", "x", "Ventas");

@@ -179,9 +179,7 @@ namespace ServerZeroCore.Tests
         [Fact]
         public void MonitorDataBase_IsAvailableOnTheServer_AndNotWhereNoServerRuns()
         {
-            string sqlServer = Path.Combine(StandIn.Stubs, "SqlServer", "bin", "Debug", "net10.0", "SqlServer.dll");
-            Assert.True(File.Exists(sqlServer), "Build the SQL Server stand-in first: dotnet build stubs/SqlServer/SqlServer.csproj");
-            using (var sql = new StandIn("dotnet", $"\"{sqlServer}\" {{port}} {{folder}}"))
+            using (var sql = new SqlServerStandIn())
             {
                 var config = new CLS_Configuration_BAL(ConfigurationTests.NewConfigPath());
                 string up = config.InsertTask(new CLS_Task_Info { TaskType = eTipoTarea.MONITOREAR_BASE_DE_DATOS, TaskDescription = "BD", Server = $"127.0.0.1,{sql.Port}", User = "sa", Password = "x", DataBase = "master" });
