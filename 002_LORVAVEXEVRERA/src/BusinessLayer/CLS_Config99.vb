@@ -153,7 +153,6 @@ Public Class CLS_Config99
             Else
                 _SystemConnectionString = String.Format("Persist Security Info=False; Integrated Security=True; Initial Catalog={0}; Server={1}", _dbSystem.Trim(), _server.Trim())
             End If
-            CONN_STRING_SIST = _SystemConnectionString
         End Set
     End Property
 
@@ -169,7 +168,6 @@ Public Class CLS_Config99
             Else
                 _PassConnectionString = String.Format("Persist Security Info=False; Integrated Security=True; Initial Catalog={0}; Server={1}", _dbPass.Trim(), _serverPassword.Trim())
             End If
-            CONN_STRING_PASS = _PassConnectionString
         End Set
     End Property
 
@@ -239,7 +237,6 @@ Public Class CLS_Config99
         End Get
         Set(ByVal value As String)
             _SystemConnectionString = value
-            CONN_STRING_SIST = value
         End Set
     End Property
 
@@ -249,7 +246,6 @@ Public Class CLS_Config99
         End Get
         Set(ByVal value As String)
             _PassConnectionString = value
-            CONN_STRING_PASS = value
         End Set
     End Property
 
