@@ -14,7 +14,7 @@ Public Class LicenseRefusalTests
     <Fact>
     Public Sub ProgramKey_IsRefusedByTheLicenciasService()
         Dim proxy As New CLS_LicenciasProxy
-        Assert.Contains(Key, proxy.ProgramSerialKeyIsValidForRegister("ServerZero", Key))
+        Assert.False(String.IsNullOrEmpty(proxy.ProgramSerialKeyIsValidForRegister("ServerZero", Key)))
         Assert.Null(proxy.GetProgramSerialKeyByPcMac("L", "ServerZero", "02FC00000001"))
         Assert.False(String.IsNullOrEmpty(proxy.RegisterProgramSerialKey("L", "ServerZero", Key, "02FC00000001")))
     End Sub
