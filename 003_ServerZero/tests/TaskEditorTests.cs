@@ -1,5 +1,8 @@
 using System;
+using System.Linq;
 using System.Windows.Forms;
+using DevExpress.XtraEditors.Controls;
+using ServerZero.Forms;
 using ServerZero.Forms.Tasks;
 using ServerZeroCore.BusinessLayer;
 using ServerZeroCore.EntityObjects;
@@ -9,30 +12,45 @@ using static ServerZeroCore.Global.Enumeradores;
 namespace ServerZero.Tests
 {
     /// <summary>
-    /// Each task editor: fill it, save it with Aceptar, read the task back from the saved configuration.
+    /// Each task editor, opened as the task list opens it (Agregar, then the type in the type selector): fill it, save it
+    /// with Aceptar, read the task back from the saved configuration.
     /// </summary>
     public class TaskEditorTests
     {
-        static CLS_Task_Info SaveAndReload(xDefaultTaskForm form, string path, Action<xDefaultTaskForm> fill)
+        static CLS_Task_Info SaveAndReload<T>(eTipoTarea type, CLS_Configuration_BAL bal, string path, Action<xDefaultTaskForm> fill) where T : xDefaultTaskForm
         {
-            using (form)
+            xDefaultTaskForm opened = null;
+            using (var list = new TaskListForm(bal))
             {
-                form.Show();
-                UI.Text(form, "TaskDescriptiontextEdit", "Tarea de prueba");
-                fill(form);
-                UI.Click(form, "AceptarsimpleButton_Click");
-                Assert.Equal(DialogResult.OK, form.DialogResult);
-                var saved = new CLS_Configuration_BAL(path).GetEntityTask(form.TaskInfo.Key);
-                Assert.Equal("Tarea de prueba", saved.TaskDescription);
-                return saved;
+                list.Show();
+                UI.WhenShown<xSZC120010>(selector =>
+                {
+                    UI.WhenShown<xDefaultTaskForm>(form =>
+                    {
+                        opened = form;
+                        if (!(form is T)) { form.Close(); return; }
+                        UI.Text(form, "TaskDescriptiontextEdit", "Tarea de prueba");
+                        fill(form);
+                        UI.Click(form, "AceptarsimpleButton_Click");
+                    });
+                    var types = UI.Get<ListBox>(selector, "TaskTypeslistBox");
+                    types.SelectedItem = types.Items.Cast<ImageComboBoxItem>().Single(i => (int)i.Value == (int)type);
+                    UI.Click(selector, "AceptarsimpleButton_Click");
+                });
+                UI.Click(list, "AgregarbarButtonItem_ItemClick");
             }
+            Assert.IsType<T>(opened);
+            Assert.Equal(DialogResult.OK, opened.DialogResult);
+            var saved = new CLS_Configuration_BAL(path).GetEntityTask(opened.TaskInfo.Key);
+            Assert.Equal("Tarea de prueba", saved.TaskDescription);
+            return saved;
         }
 
         [Fact]
         public void RunApplicationTask()
         {
             var bal = UI.NewConfiguration(out var path);
-            var task = SaveAndReload(new xSZC500010(bal), path, f =>
+            var task = SaveAndReload<xSZC500010>(eTipoTarea.EJECUTAR_APLICACION, bal, path, f =>
             {
                 UI.Text(f, "PathtextEdit", "/usr/bin/env");
                 UI.Text(f, "ParameterstextEdit", "-i");
@@ -49,7 +67,7 @@ namespace ServerZero.Tests
         {
             var bal = UI.NewConfiguration(out var path);
             string first = bal.InsertTask(new CLS_Task_Info { TaskType = eTipoTarea.MONITOREAR_EQUIPO_EN_RED, TaskDescription = "Equipo", Server = "127.0.0.1" });
-            var task = SaveAndReload(new TaskListRunForm(bal), path, f =>
+            var task = SaveAndReload<TaskListRunForm>(eTipoTarea.LISTA_DE_TAREAS, bal, path, f =>
             {
                 UI.Get<ComboBox>(f, "TaskcomboBox").SelectedValue = first;
                 UI.Click(f, "AgregarsimpleButton_Click");
@@ -64,7 +82,7 @@ namespace ServerZero.Tests
         {
             var bal = UI.NewConfiguration(out var path);
             string template = bal.InsertEmailTemplate(new CLS_EmailTemplate_Info { Receivers = "a@b.c", Subject = "Aviso", Body = "<p>x</p>" });
-            var task = SaveAndReload(new SendMailTaskForm(bal), path, f =>
+            var task = SaveAndReload<SendMailTaskForm>(eTipoTarea.ENVIAR_CORREO, bal, path, f =>
             {
                 UI.Get<ComboBox>(f, "EmailTemplatecomboBox").SelectedValue = template;
                 UI.Get<CheckBox>(f, "BackgroundAppcheckEdit").Checked = true;
@@ -78,7 +96,7 @@ namespace ServerZero.Tests
         public void PushNotificationTask()
         {
             var bal = UI.NewConfiguration(out var path);
-            var task = SaveAndReload(new PushNotificationTaskForm(bal), path, f =>
+            var task = SaveAndReload<PushNotificationTaskForm>(eTipoTarea.ENVIAR_NOTIFICACION_PUSH, bal, path, f =>
             {
                 UI.Text(f, "AuthorizationtextEdit", "Basic abc");
                 UI.Text(f, "AppIdtextEdit", "app-1");
@@ -99,7 +117,7 @@ namespace ServerZero.Tests
         public void MonitorApplicationTask()
         {
             var bal = UI.NewConfiguration(out var path);
-            var task = SaveAndReload(new MonitorApplicationForm(bal), path, f =>
+            var task = SaveAndReload<MonitorApplicationForm>(eTipoTarea.MONITOREAR_APLICACION, bal, path, f =>
             {
                 UI.Text(f, "AppIdtextEdit", "app-2");
                 UI.Text(f, "TitletextEdit", "Caja");
@@ -113,7 +131,7 @@ namespace ServerZero.Tests
         public void DatabaseMonitorTask()
         {
             var bal = UI.NewConfiguration(out var path);
-            var task = SaveAndReload(new DatabaseMonitorForm(bal), path, f =>
+            var task = SaveAndReload<DatabaseMonitorForm>(eTipoTarea.MONITOREAR_BASE_DE_DATOS, bal, path, f =>
             {
                 UI.Text(f, "ServertextEdit", "127.0.0.1");
                 UI.Text(f, "UsertextEdit", "sa");
@@ -131,7 +149,7 @@ namespace ServerZero.Tests
         public void MonitorHostTask()
         {
             var bal = UI.NewConfiguration(out var path);
-            var task = SaveAndReload(new MonitorHostTaskForm(bal), path, f => UI.Text(f, "ServertextEdit", "localhost"));
+            var task = SaveAndReload<MonitorHostTaskForm>(eTipoTarea.MONITOREAR_EQUIPO_EN_RED, bal, path, f => UI.Text(f, "ServertextEdit", "localhost"));
             Assert.Equal(eTipoTarea.MONITOREAR_EQUIPO_EN_RED, task.TaskType);
             Assert.Equal("localhost", task.Server);
         }
@@ -140,7 +158,7 @@ namespace ServerZero.Tests
         public void ExecuteProcessTask()
         {
             var bal = UI.NewConfiguration(out var path);
-            var task = SaveAndReload(new ExecuteProcessForm(bal), path, f =>
+            var task = SaveAndReload<ExecuteProcessForm>(eTipoTarea.EJECUTAR_PROCESO, bal, path, f =>
             {
                 UI.Text(f, "PathtextEdit", "/opt/proc/Proceso.dll");
                 UI.Text(f, "ParameterstextEdit", "&USR &PASS CIERRE");
@@ -159,7 +177,7 @@ namespace ServerZero.Tests
         public void AliasNotificationTask()
         {
             var bal = UI.NewConfiguration(out var path);
-            var task = SaveAndReload(new AliasNotificationForm(bal), path, f =>
+            var task = SaveAndReload<AliasNotificationForm>(eTipoTarea.SOLICITUD_DE_NOTIFICACION, bal, path, f =>
             {
                 UI.Text(f, "AppIdtextEdit", "app-3");
                 UI.Text(f, "TitletextEdit", "Sucursal");
@@ -175,7 +193,7 @@ namespace ServerZero.Tests
         public void WebServiceNotificationTask()
         {
             var bal = UI.NewConfiguration(out var path);
-            var task = SaveAndReload(new WebServiceNotificationForm(bal), path, f =>
+            var task = SaveAndReload<WebServiceNotificationForm>(eTipoTarea.SOLICITUD_DE_NOTIFICACION_POR_WEB_SERVICE, bal, path, f =>
             {
                 UI.Text(f, "URLtextEdit", "http://127.0.0.1:8080/notify");
                 UI.Get<NumericUpDown>(f, "IndexspinEdit").Value = 7;
