@@ -1,6 +1,7 @@
 ''' <summary>
-''' Starts the SQL Server stand-in (SqlServerStandIn) with the Password database of 002_LORVAVEXEVRERA/sql and its user 1,
-''' creates the Sistema and Estuder databases from 001_LicenseCore/sql, and points LORVAVEX.EVRERA's CONFIG at them.
+''' Starts stubs/SqlServer (the SQL Server stand-in) on a free 127.0.0.1 port with a temporary data folder,
+''' creates the Sistema and Estuder databases from 001_LicenseCore/sql and Password from 002's, and points
+''' LORVAVEX.EVRERA's CONFIG at them.
 ''' </summary>
 Public Class SqlServerFixture
     Implements IDisposable

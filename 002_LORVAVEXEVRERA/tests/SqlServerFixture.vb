@@ -1,7 +1,8 @@
 ''' <summary>
-''' Starts the SQL Server stand-in (SqlServerStandIn) with the Password and System databases from 002_LORVAVEXEVRERA/sql,
-''' points CONFIG at them and sets gUsuario (CLS_USUARIO.Insert writes its ID as CREATE_USER). Dispose puts back what
-''' CONFIG and gUsuario held before, for the other classes of the UI collection (UiSqlFixture).
+''' Starts stubs/SqlServer (the SQL Server stand-in) on a free 127.0.0.1 port with a temporary data folder,
+''' creates the Password and System databases from 002_LORVAVEXEVRERA/sql, points CONFIG at them and
+''' sets gUsuario (CLS_USUARIO.Insert writes its ID as CREATE_USER). Dispose puts back what CONFIG and gUsuario
+''' held before, for the other classes of the UI collection (UiSqlFixture).
 ''' </summary>
 Public Class SqlServerFixture
     Implements IDisposable
