@@ -191,28 +191,35 @@ namespace ServerZero.Tests
         [Theory]
         [InlineData(0, ePeriodicidad.FECHA_ESPECIFICA)]
         [InlineData(1, ePeriodicidad.DIARIO)]
-        public void TaskIsScheduledOnceOrDaily(int option, ePeriodicidad periodicity)
+        [InlineData(4, ePeriodicidad.MONITOREO)]
+        public void TaskIsScheduledOnceDailyOrMonitoring_AndComesDueAtItsTime(int option, ePeriodicidad periodicity)
         {
             var bal = UI.NewConfiguration(out var path);
-            var app = bal.GetEntityTask(bal.InsertTask(new CLS_Task_Info { TaskType = eTipoTarea.EJECUTAR_APLICACION, TaskDescription = "Respaldo", Path = "/bin/true" }));
-            using (var form = new ScheduleTaskForm(bal) { TaskInfo = app })
+            var host = bal.GetEntityTask(bal.InsertTask(new CLS_Task_Info { TaskType = eTipoTarea.MONITOREAR_EQUIPO_EN_RED, TaskDescription = "Equipo", Server = "localhost" }));
+            using (var form = new ScheduleTaskForm(bal) { TaskInfo = host })
             {
                 form.Show();
                 UI.DoEvents(100);
                 UI.Get<DevExpress.XtraEditors.RadioGroup>(form, "radioGroup1").SelectedIndex = option;
                 UI.Get<DevExpress.XtraEditors.DateEdit>(form, "DatedateEdit").DateTime = DateTime.Today.AddDays(1);
                 UI.Get<DevExpress.XtraEditors.TimeEdit>(form, "TimetimeEdit").Time = DateTime.Today.AddHours(9);
-                UI.Get<NumericUpDown>(form, "FrequencyspinEdit").Value = 30;
+                UI.Get<NumericUpDown>(form, option == 4 ? "MonitorTimespinEdit" : "FrequencyspinEdit").Value = 30;
                 // Leaving each field validates it, which writes it into the schedule through its binding.
                 form.ValidateChildren();
                 UI.Click(form, "AceptarsimpleButton_Click");
                 Assert.Equal(DialogResult.OK, form.DialogResult);
                 var saved = new CLS_Configuration_BAL(path).GetEntityScheduledTask(form.ScheduledTaskInfo.Key);
                 Assert.Equal(periodicity, saved.Periodicity);
-                Assert.Equal(30, saved.Frequency);
-                Assert.Equal(9, saved.Time.Hour);
+                if (option == 4)
+                    Assert.Equal(30, saved.MonitorTime);
+                else
+                    Assert.Equal((30, 9), (saved.Frequency, saved.Time.Hour));
+                // The execution record that Aceptar resets reads back as never run: not due before its time, due at it.
+                var execution = new CLS_Execution_BAL().IsTimeToExecuteTask(saved);
+                Assert.False(execution.IsTimeToExecute);
+                Assert.True(execution.NextExecution > DateTime.Now);
                 if (option == 0)
-                    Assert.Equal(DateTime.Today.AddDays(1), saved.Date.Date);
+                    Assert.Equal((DateTime.Today.AddDays(1), DateTime.Today.AddDays(1).AddHours(9)), (saved.Date.Date, execution.NextExecution));
             }
         }
     }
