@@ -158,7 +158,7 @@ namespace ServerZeroCore.Tests
         }
 
         [Fact]
-        public void RemoteProcess_IsRunByTheConnectedServiceClient_AndItsResultComesBack()
+        public void ConnectedServiceClient_AnswersTheMonitorProbe_AndRunsARemoteProcessWhoseResultComesBack()
         {
             using (var fixture = new SocketServerFixture())
             {
@@ -168,6 +168,10 @@ namespace ServerZeroCore.Tests
                 {
                     var until = DateTime.Now.AddSeconds(10);
                     while (fixture.Server.ConnectedClientBal.FindClient("d2446d26-a181-41bb-a9cf-fc366c723d4f", null) == null && DateTime.Now < until) System.Threading.Thread.Sleep(20);
+                    string monitor = fixture.Config.InsertTask(new CLS_Task_Info { TaskType = eTipoTarea.MONITOREAR_APLICACION, AppId = "d2446d26-a181-41bb-a9cf-fc366c723d4f" });
+                    var monitored = Perform(fixture.Config, monitor).result;
+                    Assert.Equal(("Disponible", "El servicio de ServerZero se encuentra en ejecución"), (monitored.Status, monitored.Message));
+
                     string process = fixture.Config.InsertTask(new CLS_Task_Info { TaskType = eTipoTarea.EJECUTAR_PROCESO, Path = "/nonexistent/Plugin.dll", Parameters = "x", RemoteExecution = true });
 
                     var result = Perform(fixture.Config, process).result;
