@@ -135,6 +135,14 @@ namespace ServerZeroCore.Tests
         }
 
         [Fact]
+        public void MonitorHost_WithNoServer_IsNotAvailable()
+        {
+            var config = new CLS_Configuration_BAL(ConfigurationTests.NewConfigPath());
+            var result = Perform(config, config.InsertTask(new CLS_Task_Info { TaskType = eTipoTarea.MONITOREAR_EQUIPO_EN_RED, Server = "" })).result;
+            Assert.Equal((false, "No disponible"), (result.Success, result.Status));
+        }
+
+        [Fact]
         public void MonitorApplication_AndNotificationRequest_GoThroughTheSocketServer()
         {
             using (var fixture = new SocketServerFixture())

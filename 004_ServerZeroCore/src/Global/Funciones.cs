@@ -126,6 +126,8 @@ namespace ServerZeroCore.Global
             {
                 using (var ping = new Ping())
                 {
+                    // Mono pings an empty name as a local address; .NET refuses it.
+                    if (string.IsNullOrEmpty(HostName)) throw new ArgumentNullException("hostNameOrAddress");
                     var reply = ping.Send(HostName, TimeOut);
                     if (reply.Status == IPStatus.Success) return true;
                     Message = $"El equipo {HostName} no respondió: {reply.Status}";
@@ -202,7 +204,9 @@ namespace ServerZeroCore.Global
         {
             if (IsWindows) return Process.GetProcessesByName(Name);
             string ReadCommandLine(int Id) { try { return File.ReadAllText($"/proc/{Id}/cmdline"); } catch { return string.Empty; } }
-            return Process.GetProcesses().Where(x => x.ProcessName == Name || ReadCommandLine(x.Id).Contains(Name + ".exe\0")).ToArray();
+            // A process that ends during the scan has no name any more: it is skipped.
+            bool Named(Process x) { try { return x.ProcessName == Name; } catch (InvalidOperationException) { return false; } }
+            return Process.GetProcesses().Where(x => Named(x) || ReadCommandLine(x.Id).Contains(Name + ".exe\0")).ToArray();
         }
 
         /// <summary>
