@@ -231,8 +231,9 @@ namespace ServerZeroCore.Tests
             using (var fixture = new SocketServerFixture())
             {
                 // The second service runs from this folder, listens on its own port and connects to the fixture as a monitored client.
+                // Its registry is kept in this folder too: killed, it would leave its trial key empty in the machine's registry.
                 new CLS_Configuration_BAL().SaveGeneralConfig(new CLS_GeneralConfig_Info { ServicePort = StandIn.FreePort(), ClientHostName = "127.0.0.1", ClientPort = fixture.Server.Port, IsMonitorable = true });
-                var service = Process.Start(new ProcessStartInfo("mono", $"\"{Path.Combine(StandIn.BaseDir, "ServerZeroService.exe")}\"") { UseShellExecute = false, RedirectStandardInput = true });
+                var service = Process.Start(new ProcessStartInfo("mono", $"\"{Path.Combine(StandIn.BaseDir, "ServerZeroService.exe")}\"") { UseShellExecute = false, RedirectStandardInput = true, Environment = { ["MONO_REGISTRY_PATH"] = Path.Combine(StandIn.BaseDir, "registry") } });
                 try
                 {
                     var until = DateTime.Now.AddSeconds(60);
