@@ -79,8 +79,8 @@ namespace StatisticsServer
                 host.AddServiceEndpoint(typeof(IService), new WSHttpBinding(SecurityMode.None), address);
                 host.Open();
                 Console.WriteLine("Statistics stand-in listening on " + address);
-                // Ends when stdin closes (or the process is killed).
-                while (Console.ReadLine() != null) { }
+                // Runs until it is stopped (Ctrl+C or a signal).
+                System.Threading.Thread.Sleep(System.Threading.Timeout.Infinite);
             }
         }
     }
