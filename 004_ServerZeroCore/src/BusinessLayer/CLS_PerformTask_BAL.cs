@@ -702,7 +702,7 @@ namespace ServerZeroCore.BusinessLayer
             {
                 //SOLICITUD PARA QUE EL CLIENTE PROCESE LA TAREA REMOTA
                 Request Request = new Request();
-                Request.ResquestType = eRequestType.EXECUTE_TASK;
+                Request.ResquestType = eRequestType.EXECUTE_PROCESS;
                 Request.Description = "EXECUTE_TASK";
                 Request.Data = CLS_Json.SerializeObject(TaskInfo);
                 CLS_Json.DeserializeObject(Request.Data, typeof(CLS_Task_Info));
