@@ -36,7 +36,7 @@ namespace ServerZero.Tests
             {
                 UI.Text(f, "PathtextEdit", "/usr/bin/env");
                 UI.Text(f, "ParameterstextEdit", "-i");
-                UI.Get<NumericUpDown>(f, "TimeOutspinEdit").Value = 5;
+                UI.Text(f, "TimeOutspinEdit", "5"); // typed: a single digit
             });
             Assert.Equal(eTipoTarea.EJECUTAR_APLICACION, task.TaskType);
             Assert.Equal("/usr/bin/env", task.Path);

@@ -500,6 +500,9 @@ namespace DevExpress.XtraEditors
         public object EditValue { get => Value; set => Value = Clamp(value == null || value is DBNull ? 0m : Convert.ToDecimal(value)); }
         decimal Clamp(decimal v) => Math.Max(Minimum, Math.Min(Maximum, v));
         protected override void OnValueChanged(EventArgs e) { base.OnValueChanged(e); EditValueChanged?.Invoke(this, e); }
+        // Mono leaves ChangingText set when the text is rewritten unchanged, so the next change typed (one digit) is
+        // not taken as the user's and never reaches Value: clear it, as .NET's Text setter does.
+        protected override void UpdateEditText() { base.UpdateEditText(); ChangingText = false; }
         void ApplyProperties()
         {
             decimal min = Properties.MinValue, max = Properties.MaxValue;
@@ -554,6 +557,9 @@ namespace DevExpress.XtraEditors
             finally { quiet = false; }
         }
         protected virtual void ShowFormat() => Format = DateTimePickerFormat.Short;
+        // Mono's picker keeps a part being typed (a "3" for March, a "7" in TimeEdit) until its LostFocus, which comes
+        // after Validating, where the binding reads the value: let it end that edit when focus leaves, before that.
+        protected override void OnLeave(EventArgs e) { OnLostFocus(e); base.OnLeave(e); }
         protected override void OnValueChanged(EventArgs e)
         {
             if (quiet) return;
@@ -582,6 +588,7 @@ namespace DevExpress.XtraEditors
         public object EditValue { get => Value; set => Time = value == null || value is DBNull ? DateTime.Today : Convert.ToDateTime(value); }
         public DateTime Time { get => Value; set => Value = value < MinDate ? MinDate : value; }
         protected override void OnValueChanged(EventArgs e) { base.OnValueChanged(e); EditValueChanged?.Invoke(this, e); TimeChanged?.Invoke(this, e); }
+        protected override void OnLeave(EventArgs e) { OnLostFocus(e); base.OnLeave(e); } // as in DateEdit
     }
 
     public class CheckEdit : CheckBox
