@@ -106,6 +106,26 @@ namespace ServerZero.Tests
         }
 
         [Fact]
+        public void TaskDeletedInTheListOpenedAgainLeavesItsGrid()
+        {
+            var bal = UI.NewConfiguration(out _);
+            foreach (var description in new[] { "Uno", "Dos" })
+                bal.InsertTask(new CLS_Task_Info { TaskType = eTipoTarea.MONITOREAR_EQUIPO_EN_RED, TaskDescription = description, Server = "localhost" });
+            // MainForm's Tareas opens the list on its one configuration each time and disposes it when closed.
+            using (var first = new TaskListForm(bal)) first.Show();
+            using (var form = new TaskListForm(bal))
+            {
+                form.Show();
+                var view = UI.Get<DevExpress.XtraGrid.Views.Grid.GridView>(form, "TareasgridView");
+                view.FocusedRowHandle = 0;
+                UI.AnswerMessageBox(DialogResult.Yes);
+                UI.Click(form, "EliminarbarButtonItem_ItemClick");
+                Assert.Equal(1, view.DataRowCount);
+                Assert.Equal("Dos", view.GetRowCellValue(0, "TaskDescription"));
+            }
+        }
+
+        [Fact]
         public void TemplatesAndOutgoingMailAreAddedEditedAndDeleted()
         {
             var bal = UI.NewConfiguration(out var path);

@@ -168,6 +168,10 @@ namespace DevExpress.XtraGrid
             Binding.ListChanged += (s, e) => footer.Invalidate();
         }
 
+        // Mono's grid stays bound, emptied, after its form is disposed: a row deleted then makes it throw, and the DataView
+        // drops the change for the listeners after it (the grid of that form opened again on the same table). Let go of it.
+        protected override void Dispose(bool disposing) { if (disposing) Binding.DataSource = null; base.Dispose(disposing); }
+
         internal void Show(GridView view, object source)
         {
             if (View != null && View != view && View.Host == this) View.Host = null;
