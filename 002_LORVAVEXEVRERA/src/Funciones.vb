@@ -44,6 +44,19 @@ Public NotInheritable Class Funciones
     End Function
 
     ''' <summary>
+    ''' Abre un archivo o una liga con el programa que tenga asociado
+    ''' </summary>
+    Public Shared Sub OpenFileOrLink(ByVal FileOrLink As String, Optional ByVal WorkingDirectory As String = "")
+        Dim psi As New ProcessStartInfo(FileOrLink)
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            ' Mono finds xdg-open but starts no program for a file or a URL on Linux; xdg-open hands it to the desktop's program.
+            psi = New ProcessStartInfo("xdg-open", """" & FileOrLink & """")
+        End If
+        psi.WorkingDirectory = WorkingDirectory
+        Process.Start(psi)
+    End Sub
+
+    ''' <summary>
     ''' Método para codificar texto
     ''' </summary>
     ''' <param name="txt">Texto sin codificar</param>

@@ -149,33 +149,50 @@ Public Class OutsideServersTests
         Assert.Equal("saldo 1500", Received(mail, 1, "informe.txt"))
     End Sub
 
-    <Fact>
-    Public Sub Email_PerformMailTo()
-        ' xdg-open (Debian's xdg-utils) hands the link to the mail client registered in stubs/MailClient, which
-        ' writes the new message as a draft.
+    ''' <summary>
+    ''' Runs open with xdg-open (Debian's xdg-utils) finding the stand-ins registered in stubs/MailClient (mail
+    ''' client, spreadsheet program), and returns the text of the file written that the stand-in writes.
+    ''' </summary>
+    Private Function ThroughXdgOpen(ByVal open As Action, ByVal written As String) As String
         Dim client = Path.Combine(Repo, "stubs", "MailClient")
-        Dim drafts = Path.Combine(_dir, "drafts")
         Dim env As New Dictionary(Of String, String) From {{"PATH", client & ":" & Environment.GetEnvironmentVariable("PATH")},
-            {"XDG_DATA_DIRS", client}, {"XDG_DATA_HOME", _dir}, {"XDG_CONFIG_HOME", _dir}, {"MAIL_CLIENT_DRAFTS", drafts}}
+            {"XDG_DATA_DIRS", client & ":/usr/share"}, {"XDG_DATA_HOME", _dir}, {"XDG_CONFIG_HOME", _dir},
+            {"MAIL_CLIENT_DRAFTS", Path.Combine(_dir, "drafts")}, {"SPREADSHEET_OPENED", Path.Combine(_dir, "opened.log")}}
         Dim saved = env.Keys.ToDictionary(Function(k) k, Function(k) Environment.GetEnvironmentVariable(k))
         Try
             For Each kv In env
                 Environment.SetEnvironmentVariable(kv.Key, kv.Value)
             Next
-            Assert.True(BusinessLayer.CLS_Email.PerformMailTo("ana@corp.local", "Hola equipo", "Saludos"))
+            open()
         Finally
             For Each kv In saved
                 Environment.SetEnvironmentVariable(kv.Key, kv.Value)
             Next
         End Try
-        Dim draft = Path.Combine(drafts, "1.eml")
         For i = 1 To 100
-            If IO.File.Exists(draft) Then Exit For
+            If IO.File.Exists(written) Then Exit For
             Threading.Thread.Sleep(100)
         Next
-        Dim text = IO.File.ReadAllText(draft)
+        Return IO.File.ReadAllText(written)
+    End Function
+
+    <Fact>
+    Public Sub Email_PerformMailTo()
+        ' The stand-in mail client writes the new message as a draft.
+        Dim text = ThroughXdgOpen(Sub() Assert.True(BusinessLayer.CLS_Email.PerformMailTo("ana@corp.local", "Hola equipo", "Saludos")),
+                                  Path.Combine(_dir, "drafts", "1.eml"))
         Assert.Contains("To: ana@corp.local" & vbLf & "Subject: Hola equipo" & vbLf, text)
         Assert.EndsWith(vbLf & vbLf & "Saludos" & vbLf, text)
+    End Sub
+
+    <Fact>
+    Public Sub Excel_OpenExcelFile()
+        ' The stand-in spreadsheet program lists the files it opens.
+        Dim file = Path.Combine(_dir, "reporte final.xls")
+        Dim dt As New DataTable("Hoja")
+        dt.Columns.Add("CLAVE")
+        BusinessLayer.CLS_Excel.Save2ExcelFile(dt, file)
+        Assert.Equal(file & vbLf, ThroughXdgOpen(Sub() BusinessLayer.CLS_Excel.OpenExcelFile(file), Path.Combine(_dir, "opened.log")))
     End Sub
 
     <Fact>

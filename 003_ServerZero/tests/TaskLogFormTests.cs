@@ -44,17 +44,31 @@ namespace ServerZero.Tests
                 Assert.Equal("2", figures.Rows[0]["Value"]);
                 Assert.Equal("2", figures.Rows[4]["Value"]);
 
-                // Exportar a Excel: the file name is typed in the save dialog; no program opens
-                // .xls files here, so the window reports that and the file stays written.
-                string file = Path.Combine(Path.GetTempPath(), "bitacora-" + Guid.NewGuid().ToString("N") + ".xls");
+                // Exportar a Excel: the file name is typed in the save dialog; the written file goes through
+                // xdg-open to the stand-in spreadsheet program of stubs/MailClient, which lists the files it opens.
+                string file = Path.Combine(Path.GetTempPath(), "bitacora-" + Guid.NewGuid().ToString("N") + ".xls"), opened = file + ".opened", home = file + ".home";
+                var repo = new DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory);
+                while (!Directory.Exists(Path.Combine(repo.FullName, "stubs"))) repo = repo.Parent;
+                string client = Path.Combine(repo.FullName, "stubs", "MailClient");
+                var env = new Dictionary<string, string> { ["PATH"] = client + ":" + Environment.GetEnvironmentVariable("PATH"), ["XDG_DATA_DIRS"] = client + ":/usr/share",
+                    ["XDG_DATA_HOME"] = home, ["XDG_CONFIG_HOME"] = home, ["SPREADSHEET_OPENED"] = opened };
+                var saved = env.Keys.ToDictionary(k => k, Environment.GetEnvironmentVariable);
                 UI.WhenShown<Form>(dialog =>
                 {
                     dialog.Controls.OfType<ComboBox>().First(c => c.GetType() == typeof(ComboBox) && c.Text == "").Text = file;
-                    UI.AnswerMessageBox(DialogResult.OK);
                     dialog.Controls.OfType<Button>().First(b => b.Text == "Save").PerformClick();
                 }, dialog => dialog.GetType().Name == "DialogForm");
-                UI.Click(form, "ExpExcelbarButtonItem_ItemClick");
-                Assert.True(File.Exists(file));
+                try
+                {
+                    foreach (var kv in env) Environment.SetEnvironmentVariable(kv.Key, kv.Value);
+                    UI.Click(form, "ExpExcelbarButtonItem_ItemClick");
+                }
+                finally
+                {
+                    foreach (var kv in saved) Environment.SetEnvironmentVariable(kv.Key, kv.Value);
+                }
+                for (int i = 0; i < 100 && !File.Exists(opened); i++) UI.DoEvents(100);
+                Assert.Equal(file + "\n", File.ReadAllText(opened));
                 Assert.True(new FileInfo(file).Length > 0);
             }
         }

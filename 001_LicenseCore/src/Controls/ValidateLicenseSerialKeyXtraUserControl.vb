@@ -77,7 +77,7 @@ Public Class ValidateLicenseSerialKeyXtraUserControl
         Try
             Me.Cursor = Cursors.WaitCursor
             Me.SetProgramMessage("Abriendo la página del producto...")
-            System.Diagnostics.Process.Start(Me.ProductUrl)
+            LORVAVEX.EVRERA.Funciones.OpenFileOrLink(Me.ProductUrl)
         Catch ex As Exception
             MessageBox.Show(ex.Message)
         Finally

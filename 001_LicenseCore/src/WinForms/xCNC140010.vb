@@ -123,7 +123,7 @@ Public Class xCNC140010
 
     Private Sub NewLicenseLinkLabel_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles NewLicenseLinkLabel.LinkClicked
 
-        System.Diagnostics.Process.Start("http://www.licencias.example/CompraLicencias/Default.aspx?CatId=1")
+        LORVAVEX.EVRERA.Funciones.OpenFileOrLink("http://www.licencias.example/CompraLicencias/Default.aspx?CatId=1")
 
     End Sub
 
@@ -137,7 +137,7 @@ Public Class xCNC140010
                 SetProgramMessage("Ejecutando la ayuda de este formulario...")
                 ' When no documentation URL is set, the click does nothing.
                 If Not String.IsNullOrEmpty(UrlDocumentation) Then
-                    System.Diagnostics.Process.Start(UrlDocumentation)
+                    LORVAVEX.EVRERA.Funciones.OpenFileOrLink(UrlDocumentation)
                 End If
             Catch ex As Exception
                 MessageBox.Show(ex.Message)

@@ -840,12 +840,7 @@ Public Class CLS_Email
                 strMailTo = String.Format("{0}body={1}", strMailTo, Body)
             End If
 
-            If Environment.OSVersion.Platform = PlatformID.Unix Then
-                ' Mono starts no program for a URL on Linux; xdg-open hands the link to the desktop's mail client.
-                System.Diagnostics.Process.Start("xdg-open", """" & strMailTo & """")
-            Else
-                System.Diagnostics.Process.Start(strMailTo)
-            End If
+            Funciones.OpenFileOrLink(strMailTo)
 
             Return bResult
         Catch ex As Exception

@@ -120,7 +120,7 @@ Namespace BusinessLayer
                 DataView.OptionsView.ColumnAutoWidth = True
                 DataViewDetail.OptionsView.ColumnAutoWidth = True
                 ' Opens the file with the program associated with its extension.
-                System.Diagnostics.Process.Start(FileName)
+                Funciones.OpenFileOrLink(FileName)
                 MessageBox.Show("Exportación Terminada", "Exportación", MessageBoxButtons.OK)
             Catch ex As Exception
                 Throw ex
@@ -242,18 +242,13 @@ Namespace BusinessLayer
         ''' <remarks></remarks>
         Public Shared Function OpenExcelFile(ByVal FileFullName As String) As Integer
             ' The return value is never assigned, so it is always 0.
-            Dim P As New System.Diagnostics.Process
             Try
                 Dim myPath As String = FileFullName
                 ' InStrRev is 1-based, so the working directory keeps the trailing backslash.
                 ' "C:\Data\a.xls" gives position 8 and "C:\Data\". A name without a backslash
                 ' gives 0 and an empty working directory.
                 myPath = myPath.Substring(0, InStrRev(myPath, "\"))
-                Dim psi As New ProcessStartInfo(FileFullName)
-                psi.WorkingDirectory = myPath
-                psi.Arguments = ""
-                P.StartInfo = psi
-                P.Start()
+                Funciones.OpenFileOrLink(FileFullName, myPath)
             Catch ex As Exception
                 Console.WriteLine(String.Format("OpenExcelFile: {0}", ex.Message))
                 Throw ex

@@ -136,7 +136,7 @@ namespace ServerZero.Forms
                         BitacoragridControl.ExportToXls(saveFileDialog.FileName, ExportOptions);
                         // Opens the file in whatever program the shell associates with .xls. If
                         // that fails, the error goes to the catch below.
-                        Process.Start(saveFileDialog.FileName);
+                        LORVAVEX.EVRERA.Funciones.OpenFileOrLink(saveFileDialog.FileName);
                     }
                 }
                 catch (Exception ex)
