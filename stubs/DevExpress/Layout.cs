@@ -199,7 +199,8 @@ namespace DevExpress.XtraLayout
             if (item is LayoutControlItem li && li.Control != null && CaptionRect(li, li.Control) is Rectangle cr)
             {
                 var a = li.AppearanceItemCaption;
-                var flags = TextFormatFlags.VerticalCenter | TextFormatFlags.EndEllipsis | (a.Options.UseTextOptions && a.TextOptions.HAlignment == HorzAlignment.Far ? TextFormatFlags.Right : TextFormatFlags.Left);
+                // No padding: the designer's TextSize is the width of the text alone.
+                var flags = TextFormatFlags.VerticalCenter | TextFormatFlags.EndEllipsis | TextFormatFlags.NoPadding | (a.Options.UseTextOptions && a.TextOptions.HAlignment == HorzAlignment.Far ? TextFormatFlags.Right : TextFormatFlags.Left);
                 TextRenderer.DrawText(g, li.Text, a.Options.UseFont && a.Font != null ? a.Font : Font, cr, a.Options.UseForeColor ? a.ForeColor : ForeColor, flags);
             }
             if (item is TabbedControlGroup tabs)
