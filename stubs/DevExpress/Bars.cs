@@ -104,7 +104,7 @@ namespace DevExpress.XtraBars
         }
         static void Update(Control c, BarItem item, RibbonControl ribbon, bool large)
         {
-            c.Text = item.Caption;
+            c.Text = large ? TwoLines(item.Caption) : item.Caption;
             c.Enabled = item.Enabled;
             c.Visible = item.IsVisible;
             if (c is Button b)
@@ -120,6 +120,13 @@ namespace DevExpress.XtraBars
                 try { p.Value = Math.Max(p.Minimum, Math.Min(p.Maximum, Convert.ToInt32(edit.EditValue ?? 0))); } catch (Exception) { }
             }
             SuperToolTip.Attach(c, item.SuperTip);
+        }
+        // A large item's caption goes on two lines, broken at the space nearest its middle, as in the real ribbon.
+        static string TwoLines(string caption)
+        {
+            int middle = caption.Length / 2, before = caption.LastIndexOf(' ', middle), after = caption.IndexOf(' ', middle);
+            int at = before < 0 || (after >= 0 && after - middle < middle - before) ? after : before;
+            return at < 0 ? caption : caption.Substring(0, at) + "\n" + caption.Substring(at + 1);
         }
     }
 }
@@ -177,6 +184,7 @@ namespace DevExpress.XtraBars.Ribbon
             Pages.Changed += (s, e) => { foreach (var p in Pages) { p.Changed -= Rebuild; p.Changed += Rebuild; } Rebuild(s, e); };
             PageHeaderItemLinks.Changed += Rebuild;
             Toolbar.ItemLinks.Changed += Rebuild;
+            Rebuild(this, EventArgs.Empty);
         }
         public BarItems Items { get; } = new BarItems();
         public RibbonPageCollection Pages { get; } = new RibbonPageCollection();
@@ -194,6 +202,8 @@ namespace DevExpress.XtraBars.Ribbon
         void Rebuild(object sender, EventArgs e)
         {
             dirty = true;
+            // With nothing else to show, the real ribbon holds just the RibbonForm's caption, which here is the window's own.
+            Visible = Pages.Count > 0 || PageHeaderItemLinks.Count > 0 || Toolbar.ItemLinks.Count > 0;
             if (!initializing && IsHandleCreated) BeginInvoke((Action)Build);
         }
         protected override void OnHandleCreated(EventArgs e) { base.OnHandleCreated(e); Build(); }
