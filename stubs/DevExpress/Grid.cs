@@ -122,6 +122,9 @@ namespace DevExpress.XtraGrid
             details.ResumeLayout();
             detailRow = master != null && master.IsValidRowHandle(handle) ? handle : -1;
             bool show = any && handle != collapsedRow && master?.OptionsView.ShowDetailButtons != false;
+            // Below the master rows, or beside them in a grid too low to show both one above the other.
+            details.Dock = splitter.Dock = ClientSize.Height < 300 ? DockStyle.Right : DockStyle.Bottom;
+            details.Width = ClientSize.Width / 2;
             details.Visible = splitter.Visible = show;
         }
         static object ChildList(object row, string relation)
