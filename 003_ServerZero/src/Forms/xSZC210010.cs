@@ -30,7 +30,7 @@ namespace ServerZero.Forms
             FormNamebarStaticItem.Caption = Name;
             TaskcomboBox = AddField("Tarea a ejecutar", new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList });
             ConditionradioGroup = AddField("Condición", new RadioGroup(), 130);
-            ClientSize = new System.Drawing.Size(480, 330);
+            ClientSize = new System.Drawing.Size(520, 330);
             Load += xSZC210010_Load;
         }
 
