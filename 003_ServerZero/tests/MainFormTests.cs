@@ -1,5 +1,7 @@
 using System;
 using System.Data;
+using System.Diagnostics;
+using System.Drawing;
 using System.IO;
 using System.Net;
 using System.Net.Sockets;
@@ -162,6 +164,54 @@ namespace ServerZero.Tests
             finally
             {
                 service2.Stop();
+            }
+        }
+
+        /// <summary>
+        /// The licence services stand-in, which refuses every key, at the port of LicenseCore's service addresses.
+        /// </summary>
+        static Process StartLicenseServer()
+        {
+            var dir = new DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory);
+            while (!File.Exists(Path.Combine(dir.FullName, "stubs", "LicenseServer", "license_server.py"))) dir = dir.Parent;
+            var server = Process.Start(new ProcessStartInfo("python3", $"\"{Path.Combine(dir.FullName, "stubs", "LicenseServer", "license_server.py")}\" 8731") { UseShellExecute = false });
+            WaitFor(() => { try { new TcpClient("127.0.0.1", 8731).Close(); return true; } catch (SocketException) { return false; } });
+            return server;
+        }
+
+        [Fact]
+        public void RegistrarDialogShowsAceptarAndCancelarClearOfTheKey()
+        {
+            Configure(FreePort());
+            var config = LicenseCore.GLOBAL.CONFIG;
+            LicenseCore.GLOBAL.CONFIG = new LicenseCore.EntityObjects.CLS_LicenseConfig_Info("ServerZero") { License = "L", ProgramCode = "ServerZero", PcMac = "02FC00000001" };
+            var server = StartLicenseServer();
+            try
+            {
+                using (var form = new MainForm())
+                {
+                    form.Show();
+                    Rectangle key = Rectangle.Empty, accept = Rectangle.Empty, cancel = Rectangle.Empty, panel = Rectangle.Empty;
+                    // Registrar opens the registration dialog resized for it (the service has no key for this machine).
+                    UI.WhenShown<LicenseCore.WinForms.LicenseRegistrationForm>(f =>
+                    {
+                        key = f.ValidateLicenseSerialKeyXtraUserControl1.Bounds;
+                        accept = f.AcceptSimpleButton.Bounds;
+                        cancel = f.CancelSimpleButton.Bounds;
+                        panel = f.AcceptSimpleButton.Parent.ClientRectangle;
+                        f.CancelSimpleButton.PerformClick();
+                    });
+                    UI.Click(form, "RegisterbarButtonItem_ItemClick");
+                    Assert.False(accept.IntersectsWith(key) || cancel.IntersectsWith(key));
+                    Assert.True(panel.Contains(accept) && panel.Contains(cancel));
+                    Assert.Equal("ServerZero(DEMO)", form.Text);
+                    form.Close();
+                }
+            }
+            finally
+            {
+                server.Kill();
+                LicenseCore.GLOBAL.CONFIG = config;
             }
         }
 
