@@ -83,6 +83,26 @@ Public Class SqlTests
     End Sub
 
     <Fact>
+    Public Sub PuestoAndGroup_UpdateSavesThePermissionsUnderItsOwnId()
+        Dim ids As New List(Of Integer)
+        For Each clave In {"CAJA", "AUX"}
+            Dim puesto = Always(New CLS_PUESTO With {.Clave = "P" & clave, .Descripcion = clave, .Permisos = New CLS_PERMISOS With {.Sistema = "7"}})
+            Dim grupo = Always(New CLS_GROUP With {.Clave = "G" & clave, .Descripcion = clave, .Permisos = New CLS_PERMISOS With {.Sistema = "7"}})
+            puesto.Permisos(1) = True : grupo.Permisos(1) = True
+            ids.Add(puesto.Insert()) : ids.Add(grupo.Insert())
+        Next
+        Dim aux As CLS_PUESTO = CLS_PUESTO.GetPuestoByClave_("PAUX")
+        Dim gAux As CLS_GROUP = CLS_GROUP.GetGroupByCode_("GAUX")
+        aux.Permisos = New CLS_PERMISOS With {.Sistema = "7"} : aux.Permisos(5) = True : aux.Update()
+        gAux.Permisos = New CLS_PERMISOS With {.Sistema = "7"} : gAux.Permisos(5) = True : gAux.Update()
+        Dim flags = Function(p As CLS_PERMISOS) Enumerable.Range(0, 100).Where(Function(i) p(i)).ToArray()
+        Assert.Equal({1}, flags(CLS_PERMISOS.GetPermisosByPuestoAndSystem_(7, ids(0))))
+        Assert.Equal({5}, flags(CLS_PERMISOS.GetPermisosByPuestoAndSystem_(7, ids(2))))
+        Assert.Equal({1}, flags(CLS_PERMISOS.GetPermByGroupAndSystem_(7, ids(1))))
+        Assert.Equal({5}, flags(CLS_PERMISOS.GetPermByGroupAndSystem_(7, ids(3))))
+    End Sub
+
+    <Fact>
     Public Sub Agenda_CommandBuilderInsertsUpdatesAndDeletes()
         Dim da As New CLS_DATA(Global.LORVAVEX.EVRERA.GLOBAL.CONFIG.CONN_STRING_PASS)
         Dim ds As New DataSet("AGENDA")

@@ -170,7 +170,7 @@ Public Class CLS_GROUP
 									"HORAFIN='" & Format(m_HORAFIN, "HH:mm:ss") & "' " &
 									" WHERE GROUP_NAME='" & SqlStr(_CLAVE) & "';"
 			NUM = SqlHelper.ExecuteNonQuery(cSql, CONFIG.CONN_STRING_PASS)
-			m_PERMISOS.SetPermGroup_(NUM)
+			m_PERMISOS.SetPermGroup_(_ID)
 			Return NUM
 		Catch ex As Exception
 			MessageBox.Show("Error en CLS_GROUP.Update: " & ex.Message)

@@ -151,7 +151,7 @@ Partial Public Class CLS_PUESTO
             Dim nResult As Integer = SqlHelper.ExecuteNonQuery(sql, [GLOBAL].CONFIG.CONN_STRING_PASS)
 
             'inserto permisos
-            m_PERMISOS.SetPermisosPuesto_(nResult)
+            m_PERMISOS.SetPermisosPuesto_(_ID)
             Return nResult
         Catch ex As Exception
             MessageBox.Show("Puesto.Update: " + ex.Message)
