@@ -567,7 +567,7 @@ Public Class CLS_ConfigCorp
 
     End Sub
 
-    Public Function Copy() As CLS_Config99
+    Public Function Copy() As CLS_ConfigCorp
 
         Return CLS_Reflection.CopyPropertyValues(Me)
 
