@@ -275,6 +275,23 @@ Public Class FormsSqlTests
     End Sub
 
     <Fact>
+    Public Sub Preguntar_TemaChosenWithF4AndSeleccionarGivesPreguntarBackEnabled()
+        UiSqlFixture.Exec("INSERT INTO dbTEMAS (id, DESSIS99) VALUES (31, 'CAJA')")
+        Dim after As String = Nothing
+        Dim ui = UiDriver.When(Of Forms.Preguntar)(Sub(q)
+                                                       UiDriver.Ctl(Of TextBox)(q, "txtSistema").Text = "31"
+                                                       UiDriver.Ctl(Of TextBox)(q, "txtSistema").Focus()
+                                                       UiDriver.Key(Keys.F4)   ' returns when the lookup is left
+                                                       after = q.Enabled & " " & UiDriver.Ctl(Of Label)(q, "lblSistema").Text
+                                                       UiDriver.Click(q, "btnSalir")
+                                                   End Sub).Then(Of Forms.ayudaF4x)(Sub(d) UiDriver.Click(d, "btnSeleccionar"))
+        Dim f As New Forms.Preguntar With {.Editar = True, .userInitials = "ANA", .userName = "ANA LOPEZ", .userLevel = "1"}
+        f.ShowDialog()
+        Assert.Equal("True CAJA", after)
+        ui.Done()
+    End Sub
+
+    <Fact>
     Public Sub MensajesVisor_ShowsTheNoticeAndSiguienteAsksForTheNext()
         UiSqlFixture.Exec("INSERT INTO dbMENSAJES (MTIPO__77, MSTATUS77, MCVEDES77, MNOMORI77, MFHACAP77, MHRACAP77, MSENDER77, MCONFIRM77, MLINEA177, MLINEA277, MLINEA377, MFHAINI77, MFHAFIN77) " &
                           "VALUES ('A', 'N', 2, 'BENITO DIAZ', getdate(), '00:00:00', 1, 0, 'Traer facturas', 'Auditoria', 'Sala 2', getdate(), getdate())")
