@@ -3,7 +3,8 @@ Imports LORVAVEX.EVRERA.DataAccess
 
 ''' <summary>
 ''' Data access of LORVAVEX.EVRERA against the SQL Server stand-in with the Password and System schema:
-''' SqlHelper, users and sign-in, a SqlCommandBuilder update as Agenda does it, and transactions.
+''' SqlHelper, users and sign-in, a SqlCommandBuilder update as Agenda does it, transactions, CLS_SMO's database copy,
+''' and SqlHelper's log, data-folder, backup and restore helpers.
 ''' In the UI collection because the sign-in test shows xLogin.
 ''' </summary>
 <Collection("UI")>
@@ -114,5 +115,47 @@ Public Class SqlTests
         End Using
         Assert.Equal("Guardado", SqlHelper.ExecuteScalar("SELECT DESSIS99 FROM dbTEMAS WHERE id = 1", Pass))
         Assert.Equal(1, CInt(SqlHelper.ExecuteScalar("SELECT COUNT(*) FROM dbTEMAS", Pass)))
+    End Sub
+
+    Private ReadOnly Server As String = New SqlClient.SqlConnectionStringBuilder(Pass).DataSource
+
+    <Fact>
+    Public Sub Smo_CopyDatabase_CopiesTheTablesAndTheirRows()
+        SqlHelper.CreateDatabase(Server, "sa", "x", "Origen")
+        Dim origen As String = SqlHelper.BuildSQLConnectionString(Server, "sa", "x", "Origen")
+        SqlHelper.ExecuteNonQuery("CREATE TABLE Clientes (ID int IDENTITY(1,1) PRIMARY KEY, NOMBRE nvarchar(40) NOT NULL); CREATE TABLE Notas (CLAVE nvarchar(10) PRIMARY KEY, TEXTO nvarchar(max))", origen)
+        SqlHelper.ExecuteNonQuery("INSERT INTO Clientes (NOMBRE) VALUES ('Ana'); INSERT INTO Clientes (NOMBRE) VALUES ('Luis'); DELETE FROM Clientes WHERE NOMBRE = 'Ana'; INSERT INTO Notas VALUES ('A', 'uno')", origen)
+        Dim info = Function(db As String) New EntityObjects.CLS_SQLConnectionInfo With {.Server = Server, .UserName = "sa", .Password = "x", .Database = db}
+
+        Assert.True(New CLS_SMO().CopyDatabase(info("Origen"), info("Copia")))
+
+        Dim copia As String = SqlHelper.BuildSQLConnectionString(Server, "sa", "x", "Copia")
+        SqlHelper.ExecuteNonQuery("INSERT INTO Clientes (NOMBRE) VALUES ('Eva')", copia)   ' the identity goes on after the copied ids
+        Assert.Equal({"2 Luis", "3 Eva"}, SqlHelper.ExecuteDatatable("SELECT ID, NOMBRE FROM Clientes ORDER BY ID", copia).Rows.Cast(Of DataRow).Select(Function(r) r("ID") & " " & r("NOMBRE")))
+        Assert.Equal("uno", SqlHelper.ExecuteScalar("SELECT TEXTO FROM Notas WHERE CLAVE = 'A'", copia))
+    End Sub
+
+    <Fact>
+    Public Sub Backup_RestoredUnderANewName_HasTheRows_InTheDataFolder()
+        Dim master As String = SqlHelper.BuildSQLConnectionString(Server, "sa", "x", "master")
+        SqlHelper.CreateDatabase(Server, "sa", "x", "Facturas")
+        Dim facturas As String = SqlHelper.BuildSQLConnectionString(Server, "sa", "x", "Facturas")
+        SqlHelper.ExecuteNonQuery("CREATE TABLE Folios (FOLIO int PRIMARY KEY, CLIENTE nvarchar(40)); INSERT INTO Folios VALUES (7, 'Ana')", facturas)
+        Assert.Equal("Facturas_log", SqlHelper.GetLogName(facturas))
+        Assert.True(SqlHelper.ShrinkLogFile(Server, "sa", "x", "Facturas"))
+        Dim dataFolder As String = SqlHelper.GetSQLDataDirectory(master)
+        Dim bak As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".bak")
+        Try
+            Dim before As Date = Now.AddSeconds(-1)
+            Assert.True(SqlHelper.BackupDatabase("Facturas", bak, master))
+            Assert.InRange(SqlHelper.VerifyLastBackup("Facturas"), before, Now.AddSeconds(1))
+
+            Assert.True(SqlHelper.RestoreDatabase("Facturas2", bak, dataFolder, SqlHelper.InfoBackUpToRestore(bak, master), master))
+
+            Assert.Equal("Ana", SqlHelper.ExecuteScalar("SELECT CLIENTE FROM Folios WHERE FOLIO = 7", SqlHelper.BuildSQLConnectionString(Server, "sa", "x", "Facturas2")))
+            Assert.True(File.Exists(Path.Combine(dataFolder, "Facturas2.MDF")))
+        Finally
+            File.Delete(bak)
+        End Try
     End Sub
 End Class

@@ -1,5 +1,5 @@
 // Stand-in for SQL Server, for tests and local runs: runs the project's T-SQL for real on SQLite, one file
-// per catalog (<dataFolder>/<name>.db), with sessions, transactions, catalog views and tiny procedures.
+// per catalog (<dataFolder>/<name>.db), with sessions, transactions, catalog views, tiny procedures, backups and restores.
 using System.Data;
 using System.Text;
 using Microsoft.Data.Sqlite;
@@ -50,6 +50,29 @@ sealed class Catalogs
         Folder = Path.GetFullPath(folder);
         Directory.CreateDirectory(Folder);
         if (Find("master") == null) Create("master");
+        if (Find("msdb") == null)
+        {
+            Create("msdb"); // the backup history: BACKUP writes it, RESTORE FILELISTONLY reads it
+            using var c = Connect(Find("msdb"));
+            Exec(c, "CREATE TABLE backupmediafamily (media_set_id INTEGER PRIMARY KEY AUTOINCREMENT, physical_device_name nvarchar(260)); " +
+                    "CREATE TABLE backupset (backup_set_id INTEGER PRIMARY KEY AUTOINCREMENT, media_set_id int, database_name nvarchar(128) COLLATE NOCASE, " +
+                    "backup_start_date datetime, backup_finish_date datetime, type char(1))");
+        }
+    }
+
+    static SqliteConnection Connect(string file)
+    {
+        var c = new SqliteConnection(new SqliteConnectionStringBuilder { DataSource = file, Pooling = false, DefaultTimeout = 15 }.ToString());
+        c.Open();
+        return c;
+    }
+
+    static object Exec(SqliteConnection c, string sql, params object[] values)
+    {
+        using var cmd = c.CreateCommand();
+        cmd.CommandText = sql;
+        for (int i = 0; i < values.Length; i++) cmd.Parameters.AddWithValue("@p" + i, values[i]);
+        return cmd.ExecuteScalar();
     }
 
     public string Find(string name) =>
@@ -57,12 +80,12 @@ sealed class Catalogs
 
     public static string NameOf(string file) => Path.GetFileNameWithoutExtension(file);
 
-    /// <summary>Databases in database_id order: master is 1, the others follow by name from 5.</summary>
+    /// <summary>Databases in database_id order: master is 1, msdb 4, the others follow by name from 5.</summary>
     public List<(string Name, int Id)> List()
     {
-        var others = Directory.GetFiles(Folder, "*.db").Select(NameOf).Where(n => !n.Equals("master", StringComparison.OrdinalIgnoreCase))
+        var others = Directory.GetFiles(Folder, "*.db").Select(NameOf).Where(n => !n.Equals("master", StringComparison.OrdinalIgnoreCase) && !n.Equals("msdb", StringComparison.OrdinalIgnoreCase))
                               .OrderBy(n => n, StringComparer.OrdinalIgnoreCase).ToList();
-        var l = new List<(string, int)> { ("master", 1) };
+        var l = new List<(string, int)> { ("master", 1), ("msdb", 4) };
         for (int i = 0; i < others.Count; i++) l.Add((others[i], 5 + i));
         return l;
     }
@@ -88,7 +111,72 @@ sealed class Catalogs
         {
             var f = Find(name) ?? throw new SqlError(3701, $"Cannot drop the database '{name}', because it does not exist or you do not have permission.");
             if (name.Equals("master", StringComparison.OrdinalIgnoreCase)) throw new SqlError(3708, "Cannot drop the database 'master' because it is a system database.");
-            foreach (var x in new[] { f, f + "-wal", f + "-shm" }) File.Delete(x);
+            string data = new FileInfo(f).LinkTarget ?? f; // a restored database's file, where WITH MOVE put it
+            foreach (var x in new[] { f, data, data + "-wal", data + "-shm" }.Distinct()) File.Delete(x);
+        }
+    }
+
+    /// <summary>A database's files as the file views report them: its SQLite file (the file WITH MOVE named, for a restored
+    /// database, which the data folder links to) and the write-ahead log beside it; logical names db and db_log.</summary>
+    public List<(int Id, int Type, string Name, string Physical)> Files(string db)
+    {
+        string f = Find(db) ?? Path.Combine(Folder, db + ".db"), data = new FileInfo(f).LinkTarget ?? f, name = NameOf(f);
+        return new() { (1, 0, name, data), (2, 1, name + "_log", data + "-wal") };
+    }
+
+    /// <summary>BACKUP DATABASE .. TO DISK: a copy of the database's file at that path (replacing an earlier one there),
+    /// and its row in msdb's backup history.</summary>
+    public void Backup(string db, string disk)
+    {
+        var f = Find(db) ?? throw new SqlError(911, $"Database '{db}' does not exist. Make sure that the name is entered correctly.");
+        string start = Values.DateText(DateTime.Now);
+        disk = Path.GetFullPath(disk);
+        try
+        {
+            File.Delete(disk);
+            using var c = Connect(f);
+            Exec(c, "VACUUM INTO @p0", disk);
+        }
+        catch (Exception e) when (e is SqliteException or IOException or UnauthorizedAccessException)
+        {
+            throw new SqlError(3201, $"Cannot open backup device '{disk}'. Operating system error: {e.Message}");
+        }
+        using var m = Connect(Find("msdb"));
+        Exec(m, "INSERT INTO backupmediafamily (physical_device_name) VALUES (@p0); " +
+                "INSERT INTO backupset (media_set_id, database_name, backup_start_date, backup_finish_date, type) VALUES (last_insert_rowid(), @p1, @p2, @p3, 'D')",
+             disk, NameOf(f), start, Values.DateText(DateTime.Now));
+    }
+
+    /// <summary>RESTORE FILELISTONLY: the files of the database last backed up to that file. The backup is a plain SQLite
+    /// copy, so which database it holds comes from msdb's backup history.</summary>
+    public List<(string Logical, string Physical, string Type)> FileList(string disk)
+    {
+        disk = Path.GetFullPath(disk);
+        if (!File.Exists(disk)) throw new SqlError(3201, $"Cannot open backup device '{disk}'. Operating system error 2(The system cannot find the file specified.).");
+        using var m = Connect(Find("msdb"));
+        var db = Exec(m, "SELECT s.database_name FROM backupset s JOIN backupmediafamily f ON f.media_set_id = s.media_set_id " +
+                         "WHERE f.physical_device_name = @p0 ORDER BY s.backup_set_id DESC LIMIT 1", disk) as string
+                 ?? throw new SqlError(3241, $"The media family on device '{disk}' is incorrectly formed. SQL Server cannot process this media family.");
+        return Files(db).Select(x => (x.Name, x.Physical, x.Type == 0 ? "D" : "L")).ToList();
+    }
+
+    /// <summary>RESTORE DATABASE .. FROM DISK .. WITH MOVE: the new database is a copy of the backup, at the path the data
+    /// file's MOVE names (linked from the data folder as name.db); the log's MOVE is checked, its log stays beside it.</summary>
+    public void Restore(string db, string disk, Dictionary<string, string> moves)
+    {
+        var files = FileList(disk);
+        foreach (var k in moves.Keys.Where(k => !files.Any(x => x.Logical.Equals(k, StringComparison.OrdinalIgnoreCase))))
+            throw new SqlError(3234, $"Logical file '{k}' is not part of database '{files[0].Logical}'. Use RESTORE FILELISTONLY to list the logical file names.");
+        if (db.IndexOfAny(Path.GetInvalidFileNameChars()) >= 0 || db.Trim().Length == 0) throw new SqlError(102, $"Incorrect syntax near '{db}'.");
+        string link = Path.Combine(Folder, db + ".db"), data = moves.TryGetValue(files[0].Logical, out var to) ? Path.GetFullPath(to) : link;
+        lock (gate)
+        {
+            if (Find(db) != null) throw new SqlError(1801, $"Database '{db}' already exists. Choose a different database name.");
+            if (File.Exists(data)) throw new SqlError(5170, $"Cannot create file '{data}' because it already exists. Change the file path or the file name, and retry the operation.");
+            File.Copy(disk, data);
+            if (data != link) File.CreateSymbolicLink(link, data);
+            using var c = Connect(link);
+            Exec(c, "PRAGMA journal_mode=WAL");
         }
     }
 }
@@ -327,6 +415,16 @@ sealed class Session : IDisposable
                         throw new SqlError(3701, $"Cannot drop the function '{TSql.ObjectName(t, ref q)}', because it does not exist or you do not have permission.");
                 }
                 break;
+            case "DBCC" when w1 == "SHRINKFILE": Shrink(t); return;
+            case "BACKUP" when w1 == "DATABASE": cat.Backup(t[2].T, Disk(t)); Out.Done(0, null); return;
+            case "RESTORE" when w1 == "FILELISTONLY": FileList(t); return;
+            case "RESTORE" when w1 == "DATABASE":
+                var moves = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
+                for (int k = 0; k + 3 < t.Count; k++)
+                    if (t[k].Is("MOVE") && t[k + 1].K == TK.Str && t[k + 2].Is("TO") && t[k + 3].K == TK.Str) moves[t[k + 1].T] = t[k + 3].T;
+                cat.Restore(t[2].T, Disk(t), moves);
+                Out.Done(0, null);
+                return;
             case "EXEC": case "EXECUTE": case "DBCC": case "BACKUP": case "RESTORE": case "TRUNCATE": case "WHILE":
                 throw new SqlError(40000, $"The SQL Server stand-in does not run {w0} statements.");
         }
@@ -339,6 +437,33 @@ sealed class Session : IDisposable
         c.CommandText = sql;
         c.Parameters.AddWithValue("@n", n);
         return c.ExecuteNonQuery();
+    }
+
+    static string Disk(List<Tok> t)
+    {
+        int i = t.FindIndex(x => x.Is("DISK"));
+        return i > 0 && i + 2 < t.Count && t[i + 1].IsSym("=") && t[i + 2].K == TK.Str ? t[i + 2].T : throw new SqlError(102, "Incorrect syntax near 'DISK'.");
+    }
+
+    /// <summary>RESTORE FILELISTONLY FROM DISK: LogicalName, PhysicalName and Type (D data, L log) of the backup's files.</summary>
+    void FileList(List<Tok> t)
+    {
+        var rs = new ResultSet();
+        foreach (var (name, size) in new[] { ("LogicalName", 128), ("PhysicalName", 260), ("Type", 1) }) rs.Cols.Add(new Column { Name = name, Type = TdsType.NVarCharOf(size), Expression = true });
+        foreach (var f in cat.FileList(Disk(t))) rs.Rows.Add(new object[] { f.Logical, f.Physical, f.Type });
+        Out.Result(rs);
+        Out.Done(CmdSelect, NoCount ? null : rs.Rows.Count);
+    }
+
+    /// <summary>DBCC SHRINKFILE (name, size) of one of the current database's files: compacts its SQLite file (VACUUM)
+    /// and empties its write-ahead log.</summary>
+    void Shrink(List<Tok> t)
+    {
+        string file = t.Count > 3 && t[2].IsSym("(") ? t[3].T : "";
+        if (!cat.Files(Database).Any(f => f.Name.Equals(file, StringComparison.OrdinalIgnoreCase)))
+            throw new SqlError(8985, $"Could not locate file '{file}' for database '{Database}' in sys.database_files. The file either does not exist, or was dropped.");
+        Run("VACUUM; PRAGMA wal_checkpoint(TRUNCATE)");
+        Out.Done(0, null);
     }
 
     void Ddl(string sql)
@@ -591,6 +716,10 @@ sealed class Session : IDisposable
                 Objects().Where(o => o.Value.Type == (view == "sys_views" ? "view" : "table")).Select(o => new object[] { o.Key, o.Value.Id, XType(o.Value.Type) })),
             "sysobjects" => ("id int, name nvarchar(128) COLLATE NOCASE, xtype nchar(2), type nchar(2)",
                 Objects().Select(o => new object[] { o.Value.Id, o.Key, XType(o.Value.Type), XType(o.Value.Type) })),
+            "sys_master_files" => ("database_id int, file_id int, type tinyint, type_desc nvarchar(60), name nvarchar(128) COLLATE NOCASE, physical_name nvarchar(260)",
+                cat.List().SelectMany(d => cat.Files(d.Name).Select(f => new object[] { d.Id, f.Id, f.Type, f.Type == 0 ? "ROWS" : "LOG", f.Name, f.Physical }))),
+            "sys_database_files" => ("file_id int, type tinyint, type_desc nvarchar(60), name nvarchar(128) COLLATE NOCASE, physical_name nvarchar(260)",
+                cat.Files(Database).Select(f => new object[] { f.Id, f.Type, f.Type == 0 ? "ROWS" : "LOG", f.Name, f.Physical })),
             "information_schema_tables" => ("TABLE_CATALOG nvarchar(128), TABLE_SCHEMA nvarchar(128), TABLE_NAME nvarchar(128) COLLATE NOCASE, TABLE_TYPE varchar(10)",
                 Objects().Where(o => o.Value.Type != "proc").Select(o => new object[] { Database, "dbo", o.Key, o.Value.Type == "view" ? "VIEW" : "BASE TABLE" })),
             "information_schema_columns" => ("TABLE_CATALOG nvarchar(128), TABLE_SCHEMA nvarchar(128), TABLE_NAME nvarchar(128) COLLATE NOCASE, COLUMN_NAME nvarchar(128) COLLATE NOCASE, " +

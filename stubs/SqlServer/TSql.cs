@@ -179,6 +179,7 @@ static class TSql
         {
             var s = new List<Tok>();
             int depth = 0, cases = 0;
+            bool cte = I < T.Count && T[I].Is("WITH"); // WITH x AS (...) SELECT: the first SELECT outside parentheses is its own
             while (I < T.Count)
             {
                 var t = T[I];
@@ -186,11 +187,12 @@ static class TSql
                 {
                     if (t.IsSym(";")) { if (!cond) I++; break; }
                     if (t.K == TK.Word && cases == 0 && (t.Is("ELSE") || t.Is("END"))) break;
-                    if (t.K == TK.Word && Starters.Contains(t.T) && (cond || Splits(s, t, At(1)))) break;
+                    if (t.K == TK.Word && Starters.Contains(t.T) && (cond || Splits(s, t, At(1))) && !(cte && t.Is("SELECT"))) break;
                 }
                 if (t.IsSym("(")) depth++;
                 else if (t.IsSym(")")) depth--;
                 else if (t.Is("CASE")) cases++;
+                else if (t.Is("SELECT") && depth == 0) cte = false;
                 else if (t.Is("END") && cases > 0) cases--;
                 s.Add(t);
                 I++;
@@ -232,6 +234,7 @@ static class TSql
     {
         ["sys.databases"] = "sys_databases", ["sys.views"] = "sys_views", ["sys.tables"] = "sys_tables", ["sys.objects"] = "sysobjects",
         ["information_schema.tables"] = "information_schema_tables", ["information_schema.columns"] = "information_schema_columns",
+        ["sys.master_files"] = "sys_master_files", ["sys.database_files"] = "sys_database_files",
     };
 
     static readonly Regex UsDate = new(@"^(\d{1,2})/(\d{1,2})/(\d{4})(?:\s+(\d{1,2}):(\d{2})(?::(\d{2})(?:\.(\d{1,3}))?)?)?$");
