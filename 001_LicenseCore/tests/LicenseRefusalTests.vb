@@ -9,6 +9,7 @@ Public Class LicenseRefusalTests
         Assert.Equal(CLS_LicenseServiceProxy.eActiveService.Minetra_Com_Mx, proxy.LicenseServiceActive())
         Assert.Null(proxy.GetLicense(Key))
         Assert.False(String.IsNullOrEmpty(proxy.VerifyLicenseExpiration(Key)))
+        Assert.Contains("RecoverSecurityCode", Assert.ThrowsAny(Of Exception)(Function() proxy.RecoverSecurityCode(1)).Message)
     End Sub
 
     <Fact>

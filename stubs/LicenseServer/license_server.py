@@ -2,7 +2,8 @@
 # Stand-in for the licence web services (MinetraLicencias, MinetraLicenseService, MinetraMxLicenseService)
 # that LicenseCore's SOAP clients call. It ALWAYS REFUSES: every operation gets a well-formed SOAP 1.1
 # answer that means no (no such licence or key, not valid, not registered, false, 0, empty lists, or a
-# refusal text), never a fault. It keeps nothing, makes no key and accepts no licence.
+# refusal text), or, for the two calls whose callers read no result (SaveSecurityInfo, RecoverSecurityCode),
+# a SOAP fault. It keeps nothing, makes no key and accepts no licence.
 # Usage: python3 license_server.py <port>     (listens on 127.0.0.1:<port>, any path)
 import sys
 from collections import defaultdict
@@ -18,8 +19,8 @@ TEXT = {
     "VerifyLicenseExpiration": "La licencia {SerialKey} no existe o no está vigente.",
     "SatelliteSerialIsValidForRegister": "La clave {SerialKey} no es válida para registrar {ProgramName}.",
 }
-FALSE = {"UpdateProjectVersion", "CanCreateNewProject", "SaveSecurityInfo", "RecoverSecurityCode",
-         "DeleteProject", "UnregisterSatellite", "RegisterSatelliteSerialKey"}
+FALSE = {"UpdateProjectVersion", "CanCreateNewProject", "DeleteProject", "UnregisterSatellite", "RegisterSatelliteSerialKey"}
+FAULT = {"SaveSecurityInfo", "RecoverSecurityCode"}
 ZERO = {"CreateProject", "GetDatabaseUse", "RegisterSatellite", "CreateTrainingProject", "ExistsRFC"}
 EMPTY_LIST = {"GetProjects", "GetProjectSerialKey", "GetTrainingSatellites", "ListasRFC"}
 # Any other operation (GetLicense, GetProgramSerialKey, GetProgramSerialKeyByPcMac, GetProject, ...)
@@ -54,10 +55,12 @@ class Handler(BaseHTTPRequestHandler):
             args.setdefault(child.tag.split("}")[-1], child.text or "")
         result = answer(op, args, self.path)
         inner = "" if result is None else "<%sResult>%s</%sResult>" % (op, result, op)
-        data = ('<?xml version="1.0" encoding="utf-8"?><soap:Envelope xmlns:soap="%s"><soap:Body>'
-                '<%sResponse xmlns="%s">%s</%sResponse></soap:Body></soap:Envelope>'
-                % (SOAP, op, ns, inner, op)).encode("utf-8")
-        self.send_response(200)
+        body = ("<soap:Fault><faultcode>soap:Server</faultcode><faultstring>El servicio de licencias rechaza %s."
+                "</faultstring></soap:Fault>" % op if op in FAULT else
+                '<%sResponse xmlns="%s">%s</%sResponse>' % (op, ns, inner, op))
+        data = ('<?xml version="1.0" encoding="utf-8"?><soap:Envelope xmlns:soap="%s"><soap:Body>%s</soap:Body>'
+                '</soap:Envelope>' % (SOAP, body)).encode("utf-8")
+        self.send_response(500 if op in FAULT else 200)
         self.send_header("Content-Type", "text/xml; charset=utf-8")
         self.send_header("Content-Length", str(len(data)))
         self.end_headers()
