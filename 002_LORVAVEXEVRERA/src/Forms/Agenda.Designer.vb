@@ -4,6 +4,7 @@ Partial Class Agenda
 
     'Form overrides dispose to clean up the component list.
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If Modal Then Close() ' a shown dialog gives its owner back only when closed (Mono)
         If disposing Then
             If Not (components Is Nothing) Then
                 components.Dispose()

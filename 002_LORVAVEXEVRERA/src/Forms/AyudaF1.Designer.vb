@@ -5,6 +5,7 @@ Partial Class AyudaF1
 
     'Form overrides dispose to clean up the component list.
     Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If Modal Then Close() ' a shown dialog gives its owner back only when closed (Mono)
         If disposing Then
             If Not (components Is Nothing) Then
                 components.Dispose()

@@ -8,6 +8,7 @@ Partial Class ChPass
 
     'Form reemplaza a Dispose para limpiar la lista de componentes.
     Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If Modal Then Close() ' a shown dialog gives its owner back only when closed (Mono)
         If disposing Then
             If Not components Is Nothing Then
                 components.Dispose()
