@@ -99,7 +99,7 @@ namespace ServerZeroCore.Tests
         [Fact]
         public void SendMail_InATaskList_MailsTheTemplateWithTheRunsResultsAttached()
         {
-            using (var smtp = new StandIn("/usr/bin/python3", "-m aiosmtpd -n -l 127.0.0.1:{port} -c mail_folder.MailFolder {folder}", Path.Combine(StandIn.Stubs, "MailServer")))
+            using (var smtp = new StandIn("python3", "-m aiosmtpd -n -l 127.0.0.1:{port} -c mail_folder.MailFolder {folder}", Path.Combine(StandIn.Stubs, "MailServer")))
             {
                 var config = new CLS_Configuration_BAL(ConfigurationTests.NewConfigPath());
                 config.InsertMailConfig(new CLS_EmailConfig_Info { Server = "127.0.0.1", Port = smtp.Port, Login = "serverzero@example.com", Password = "clave" });
