@@ -11,7 +11,7 @@ Public Class SqlServerFixture
     Public Sub New()
         For Each db In {("Sistema", "dbSatellites.sql"), ("Estuder", "dbBITACORA.sql")}
             LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery("CREATE DATABASE " & db.Item1, _server.ConnectionString("master"))
-            LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(File.ReadAllText(Path.Combine(SqlServerStandIn.Root, "001_LicenseCore", "sql", db.Item2)), _server.ConnectionString(db.Item1))
+            LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery(File.ReadAllText(Path.Combine(StandIn.Root, "001_LicenseCore", "sql", db.Item2)), _server.ConnectionString(db.Item1))
         Next
         LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery("INSERT INTO dbTABPASS (INICPW, NOMBREPW, LOGIN, PASET, PUESTO, NIVEL, DIAINI, DIAFIN, DIAS, HORAINI, HORAFIN) " &
                                                              "VALUES ('ADM', 'ADMIN', 'admin', '-', 1, 1, 1, 31, '*******', '00:00:00', '23:59:00')", _server.ConnectionString("Password"))

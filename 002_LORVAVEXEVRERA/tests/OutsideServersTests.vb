@@ -8,49 +8,20 @@
 Public Class OutsideServersTests
     Implements IDisposable
 
-    Private ReadOnly _servers As New List(Of Process)
+    Private ReadOnly _servers As New List(Of StandIn)
     Private ReadOnly _dir As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "outside-" & Guid.NewGuid.ToString("N"))).FullName
 
-    Private Shared ReadOnly Repo As String = FindRepo()
-
-    Private Shared Function FindRepo() As String
-        Dim d = New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
-        While Not Directory.Exists(Path.Combine(d.FullName, "stubs"))
-            d = d.Parent
-        End While
-        Return d.FullName
+    ''' <summary>Starts python3 with args ({port}: a free port) and returns the port once it takes connections.</summary>
+    Private Function StartServer(ByVal args As String, Optional ByVal pythonPath As String = Nothing) As Integer
+        Dim server As New StandIn("python3", args, pythonPath)
+        _servers.Add(server)
+        Return server.Port
     End Function
-
-    Private Shared Function FreePort() As Integer
-        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        l.Start()
-        Dim port = CType(l.LocalEndpoint, Net.IPEndPoint).Port
-        l.Stop()
-        Return port
-    End Function
-
-    ''' <summary>Starts python3 with args and waits until port takes connections.</summary>
-    Private Sub StartServer(ByVal port As Integer, ByVal args As String, Optional ByVal pythonPath As String = "")
-        Dim psi As New ProcessStartInfo("python3", args) With {.UseShellExecute = False, .WorkingDirectory = _dir}
-        psi.EnvironmentVariables("PYTHONPATH") = pythonPath
-        _servers.Add(Process.Start(psi))
-        For i = 1 To 100
-            Try
-                Using c As New Net.Sockets.TcpClient("127.0.0.1", port)
-                    Return
-                End Using
-            Catch ex As Net.Sockets.SocketException
-                Threading.Thread.Sleep(100)
-            End Try
-        Next
-        Throw New TimeoutException(args)
-    End Sub
 
     ''' <summary>A mail server (stubs/MailServer) keeping each message in a numbered folder under the returned one.</summary>
     Private Function StartMailServer(ByRef port As Integer) As String
-        port = FreePort()
         Dim folder = Path.Combine(_dir, "mail")
-        StartServer(port, $"-m aiosmtpd -n -l 127.0.0.1:{port} -c mail_folder.MailFolder ""{folder}""", Path.Combine(Repo, "stubs", "MailServer"))
+        port = StartServer($"-m aiosmtpd -n -l 127.0.0.1:{{port}} -c mail_folder.MailFolder ""{folder}""", Path.Combine(StandIn.Stubs, "MailServer"))
         Return folder
     End Function
 
@@ -65,9 +36,8 @@ Public Class OutsideServersTests
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each p In _servers
-            If Not p.HasExited Then p.Kill()
-            p.WaitForExit()
+        For Each server In _servers
+            server.Dispose()
         Next
         Directory.Delete(_dir, True)
     End Sub
@@ -107,12 +77,11 @@ Public Class OutsideServersTests
 
     <Fact>
     Public Sub Email_SendEmailBySendGrid_StartTlsAndLogin()
-        Dim port = FreePort()
         Dim mail = Path.Combine(_dir, "mail")
         Dim cert = Path.Combine(_dir, "cert.pem"), key = Path.Combine(_dir, "key.pem")
         Process.Start(New ProcessStartInfo("openssl", $"req -x509 -newkey rsa:2048 -nodes -keyout ""{key}"" -out ""{cert}"" -days 1 -subj /CN=127.0.0.1") With {.UseShellExecute = False, .RedirectStandardError = True}).WaitForExit()
         ' The relay takes mail only after STARTTLS and the login apikey / SG.clave.
-        StartServer(port, $"-m mail_tls 127.0.0.1 {port} ""{cert}"" ""{key}"" apikey SG.clave ""{mail}""", Path.Combine(Repo, "stubs", "MailServer"))
+        Dim port = StartServer($"-m mail_tls 127.0.0.1 {{port}} ""{cert}"" ""{key}"" apikey SG.clave ""{mail}""", Path.Combine(StandIn.Stubs, "MailServer"))
         ' Trust only the certificate of this local server.
         Dim thumbprint = New Security.Cryptography.X509Certificates.X509Certificate2(cert).GetCertHashString()
         Net.ServicePointManager.ServerCertificateValidationCallback = Function(s, c, ch, e) c.GetCertHashString() = thumbprint
@@ -149,38 +118,11 @@ Public Class OutsideServersTests
         Assert.Equal("saldo 1500", Received(mail, 1, "informe.txt"))
     End Sub
 
-    ''' <summary>
-    ''' Runs open with xdg-open (Debian's xdg-utils) finding the stand-ins registered in stubs/MailClient (mail
-    ''' client, spreadsheet program), and returns the text of the file written that the stand-in writes.
-    ''' </summary>
-    Private Function ThroughXdgOpen(ByVal open As Action, ByVal written As String) As String
-        Dim client = Path.Combine(Repo, "stubs", "MailClient")
-        Dim env As New Dictionary(Of String, String) From {{"PATH", client & ":" & Environment.GetEnvironmentVariable("PATH")},
-            {"XDG_DATA_DIRS", client & ":/usr/share"}, {"XDG_DATA_HOME", _dir}, {"XDG_CONFIG_HOME", _dir},
-            {"MAIL_CLIENT_DRAFTS", Path.Combine(_dir, "drafts")}, {"SPREADSHEET_OPENED", Path.Combine(_dir, "opened.log")}}
-        Dim saved = env.Keys.ToDictionary(Function(k) k, Function(k) Environment.GetEnvironmentVariable(k))
-        Try
-            For Each kv In env
-                Environment.SetEnvironmentVariable(kv.Key, kv.Value)
-            Next
-            open()
-        Finally
-            For Each kv In saved
-                Environment.SetEnvironmentVariable(kv.Key, kv.Value)
-            Next
-        End Try
-        For i = 1 To 100
-            If IO.File.Exists(written) Then Exit For
-            Threading.Thread.Sleep(100)
-        Next
-        Return IO.File.ReadAllText(written)
-    End Function
-
     <Fact>
     Public Sub Email_PerformMailTo()
         ' The stand-in mail client writes the new message as a draft.
-        Dim text = ThroughXdgOpen(Sub() Assert.True(BusinessLayer.CLS_Email.PerformMailTo("ana@corp.local", "Hola equipo", "Saludos")),
-                                  Path.Combine(_dir, "drafts", "1.eml"))
+        Dim text = StandIn.ThroughXdgOpen(Sub() Assert.True(BusinessLayer.CLS_Email.PerformMailTo("ana@corp.local", "Hola equipo", "Saludos")), _dir,
+                                          Path.Combine(_dir, "drafts", "1.eml"))
         Assert.Contains("To: ana@corp.local" & vbLf & "Subject: Hola equipo" & vbLf, text)
         Assert.EndsWith(vbLf & vbLf & "Saludos" & vbLf, text)
     End Sub
@@ -192,14 +134,13 @@ Public Class OutsideServersTests
         Dim dt As New DataTable("Hoja")
         dt.Columns.Add("CLAVE")
         BusinessLayer.CLS_Excel.Save2ExcelFile(dt, file)
-        Assert.Equal(file & vbLf, ThroughXdgOpen(Sub() BusinessLayer.CLS_Excel.OpenExcelFile(file), Path.Combine(_dir, "opened.log")))
+        Assert.Equal(file & vbLf, StandIn.ThroughXdgOpen(Sub() BusinessLayer.CLS_Excel.OpenExcelFile(file), _dir, Path.Combine(_dir, "opened.log")))
     End Sub
 
     <Fact>
     Public Sub Ftp_EveryCall()
-        Dim port = FreePort()
         Dim root = Directory.CreateDirectory(Path.Combine(_dir, "ftp")).FullName
-        StartServer(port, $"-m pyftpdlib -i 127.0.0.1 -p {port} -w -d ""{root}"" -u cargas -P Clave1")
+        Dim port = StartServer($"-m pyftpdlib -i 127.0.0.1 -p {{port}} -w -d ""{root}"" -u cargas -P Clave1")
         Dim url = $"ftp://127.0.0.1:{port}/"
         Dim local = Attachment()
 
@@ -276,7 +217,7 @@ Public Class OutsideServersTests
     Public Sub Csv_GetCSVFileData_TextDriver()
         ' unixODBC finds the "Microsoft Text Driver" stand-in through an odbcinst.ini in ODBCSYSINI.
         Dim ini = Directory.CreateDirectory(Path.Combine(_dir, "odbc")).FullName
-        IO.File.WriteAllText(Path.Combine(ini, "odbcinst.ini"), "[Microsoft Text Driver (*.txt; *.csv)]" & vbLf & "Driver=" & Path.Combine(Repo, "stubs", "TextOdbcDriver", "bin", "libtextodbc.so") & vbLf)
+        IO.File.WriteAllText(Path.Combine(ini, "odbcinst.ini"), "[Microsoft Text Driver (*.txt; *.csv)]" & vbLf & "Driver=" & Path.Combine(StandIn.Stubs, "TextOdbcDriver", "bin", "libtextodbc.so") & vbLf)
         Dim csv = Path.Combine(_dir, "lista69.csv")
         IO.File.WriteAllText(csv, "1,0012,""EMPRESA, SA"",1500.5" & vbLf & "2,0345,""DEF """"X"""""",20" & vbLf)
         Dim ds As New DataSet

@@ -1,6 +1,4 @@
 Imports System.Collections.Concurrent
-Imports System.Net
-Imports System.Net.Sockets
 Imports LORVAVEX.EVRERA.BusinessLayer
 Imports LORVAVEX.EVRERA.TcpSocket
 
@@ -8,8 +6,7 @@ Public Class ServerZeroClientTests
 
     <Fact>
     Public Sub Client_ReconnectsRegistersAnswersRequestsAndGetsMonitoring()
-        Dim probe As New TcpListener(IPAddress.Loopback, 0)
-        probe.Start() : Dim port = CType(probe.LocalEndpoint, IPEndPoint).Port : probe.Stop()
+        Dim port = StandIn.FreePort()
 
         Dim received As New BlockingCollection(Of CLS_ServerZeroClient.MessageType)
         Dim connected As CLS_ConnectedClient = Nothing

@@ -1,10 +1,7 @@
 using System;
 using System.Data;
-using System.Diagnostics;
 using System.Drawing;
 using System.IO;
-using System.Net;
-using System.Net.Sockets;
 using System.Windows.Forms;
 using DevExpress.XtraBars;
 using LORVAVEX.EVRERA.BusinessLayer;
@@ -24,15 +21,6 @@ namespace ServerZero.Tests
     /// </summary>
     public class MainFormTests
     {
-        static int FreePort()
-        {
-            var l = new TcpListener(IPAddress.Loopback, 0);
-            l.Start();
-            int port = ((IPEndPoint)l.LocalEndpoint).Port;
-            l.Stop();
-            return port;
-        }
-
         /// <summary>A fresh configuration with one daily schedule of a host task; returns the schedule key.</summary>
         static string Configure(int port)
         {
@@ -65,7 +53,7 @@ namespace ServerZero.Tests
         [Fact]
         public void MainWindowShowsSchedulesAndStartsStopsAndUnprogramsThem()
         {
-            int port = FreePort();
+            int port = StandIn.FreePort();
             string key = Configure(port);
             var service = StartService(port);
             try
@@ -106,7 +94,7 @@ namespace ServerZero.Tests
         [Fact]
         public void ConnectedApplicationsAreListed()
         {
-            int port = FreePort();
+            int port = StandIn.FreePort();
             Configure(port);
             var service = StartService(port);
             var app = new CLS_ServerZeroClient(new CLS_ServerZeroClient.Client_Info { Id = "b1a2c3d4-0000-4000-8000-000000000001", Module = "Pruebas", Name = "AppDePrueba", Alias = "Caja" });
@@ -139,7 +127,7 @@ namespace ServerZero.Tests
         [Fact]
         public void GeneralConfigurationReconnectsWhenThePortChanges()
         {
-            int port = FreePort(), port2 = FreePort();
+            int port = StandIn.FreePort(), port2 = StandIn.FreePort();
             Configure(port);
             var service2 = StartService(port2);
             try
@@ -167,25 +155,14 @@ namespace ServerZero.Tests
             }
         }
 
-        /// <summary>
-        /// The licence services stand-in, which refuses every key, at the port of LicenseCore's service addresses.
-        /// </summary>
-        static Process StartLicenseServer()
-        {
-            var dir = new DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory);
-            while (!File.Exists(Path.Combine(dir.FullName, "stubs", "LicenseServer", "license_server.py"))) dir = dir.Parent;
-            var server = Process.Start(new ProcessStartInfo("python3", $"\"{Path.Combine(dir.FullName, "stubs", "LicenseServer", "license_server.py")}\" 8731") { UseShellExecute = false });
-            WaitFor(() => { try { new TcpClient("127.0.0.1", 8731).Close(); return true; } catch (SocketException) { return false; } });
-            return server;
-        }
-
         [Fact]
         public void RegistrarDialogShowsAceptarAndCancelarClearOfTheKey()
         {
-            Configure(FreePort());
+            Configure(StandIn.FreePort());
             var config = LicenseCore.GLOBAL.CONFIG;
             LicenseCore.GLOBAL.CONFIG = new LicenseCore.EntityObjects.CLS_LicenseConfig_Info("ServerZero") { License = "L", ProgramCode = "ServerZero", PcMac = "02FC00000001" };
-            var server = StartLicenseServer();
+            // The licence services stand-in, which refuses every key, at the port of LicenseCore's service addresses.
+            var server = new StandIn("python3", $"\"{Path.Combine(StandIn.Stubs, "LicenseServer", "license_server.py")}\" {{port}}", port: 8731);
             try
             {
                 using (var form = new MainForm())
@@ -210,7 +187,7 @@ namespace ServerZero.Tests
             }
             finally
             {
-                server.Kill();
+                server.Dispose();
                 LicenseCore.GLOBAL.CONFIG = config;
             }
         }
@@ -218,7 +195,7 @@ namespace ServerZero.Tests
         [Fact]
         public void RibbonButtonsOpenTheirWindows()
         {
-            string key = Configure(FreePort());
+            string key = Configure(StandIn.FreePort());
             using (var form = new MainForm())
             {
                 form.Show();

@@ -36,6 +36,9 @@ namespace ServerZero.Tests
                 Assert.Equal($"{50f:0.00}%", figures.Rows[2]["Value"]);
                 Assert.Equal("1", figures.Rows[10]["Value"]);
 
+                // Buscar before any option is touched: "Fecha especifica" is the one selected.
+                UI.Click(form, "FindsimpleButton_Click");
+                Assert.Equal(2, log.Count);
                 UI.Get<DevExpress.XtraEditors.RadioGroup>(form, "radioGroup1").SelectedIndex = 1;
                 UI.Get<DevExpress.XtraEditors.DateEdit>(form, "StartdateEdit").DateTime = DateTime.Now.AddDays(-1);
                 UI.Get<DevExpress.XtraEditors.DateEdit>(form, "EnddateEdit").DateTime = DateTime.Now;
@@ -46,29 +49,13 @@ namespace ServerZero.Tests
 
                 // Exportar a Excel: the file name is typed in the save dialog; the written file goes through
                 // xdg-open to the stand-in spreadsheet program of stubs/MailClient, which lists the files it opens.
-                string file = Path.Combine(Path.GetTempPath(), "bitacora-" + Guid.NewGuid().ToString("N") + ".xls"), opened = file + ".opened", home = file + ".home";
-                var repo = new DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory);
-                while (!Directory.Exists(Path.Combine(repo.FullName, "stubs"))) repo = repo.Parent;
-                string client = Path.Combine(repo.FullName, "stubs", "MailClient");
-                var env = new Dictionary<string, string> { ["PATH"] = client + ":" + Environment.GetEnvironmentVariable("PATH"), ["XDG_DATA_DIRS"] = client + ":/usr/share",
-                    ["XDG_DATA_HOME"] = home, ["XDG_CONFIG_HOME"] = home, ["SPREADSHEET_OPENED"] = opened };
-                var saved = env.Keys.ToDictionary(k => k, Environment.GetEnvironmentVariable);
+                string file = Path.Combine(Path.GetTempPath(), "bitacora-" + Guid.NewGuid().ToString("N") + ".xls"), home = file + ".home";
                 UI.WhenShown<Form>(dialog =>
                 {
                     dialog.Controls.OfType<ComboBox>().First(c => c.GetType() == typeof(ComboBox) && c.Text == "").Text = file;
                     dialog.Controls.OfType<Button>().First(b => b.Text == "Save").PerformClick();
                 }, dialog => dialog.GetType().Name == "DialogForm");
-                try
-                {
-                    foreach (var kv in env) Environment.SetEnvironmentVariable(kv.Key, kv.Value);
-                    UI.Click(form, "ExpExcelbarButtonItem_ItemClick");
-                }
-                finally
-                {
-                    foreach (var kv in saved) Environment.SetEnvironmentVariable(kv.Key, kv.Value);
-                }
-                for (int i = 0; i < 100 && !File.Exists(opened); i++) UI.DoEvents(100);
-                Assert.Equal(file + "\n", File.ReadAllText(opened));
+                Assert.Equal(file + "\n", StandIn.ThroughXdgOpen(() => UI.Click(form, "ExpExcelbarButtonItem_ItemClick"), home, Path.Combine(home, "opened.log")));
                 Assert.True(new FileInfo(file).Length > 0);
             }
         }

@@ -5,8 +5,6 @@ using ServerZeroCore.Global;
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using System.Net;
-using System.Net.Sockets;
 using System.Threading.Tasks;
 using Xunit;
 using static LORVAVEX.EVRERA.BusinessLayer.CLS_ServerZeroClient;
@@ -26,11 +24,7 @@ namespace ServerZeroCore.Tests
 
         public SocketServerFixture()
         {
-            var listener = new TcpListener(IPAddress.Loopback, 0);
-            listener.Start();
-            int port = ((IPEndPoint)listener.LocalEndpoint).Port;
-            listener.Stop();
-            Server = new CLS_SocketServer { Port = port, ConfigurationBal = Config };
+            Server = new CLS_SocketServer { Port = StandIn.FreePort(), ConfigurationBal = Config };
             Server.Start();
             GeneralProperties.SocketServer = Server;
         }

@@ -9,8 +9,6 @@ using System.Configuration;
 using System.Diagnostics;
 using System.IO;
 using System.Linq;
-using System.Net;
-using System.Net.Sockets;
 using System.Threading;
 using System.Web.Script.Serialization;
 using Xunit;
@@ -18,58 +16,6 @@ using static ServerZeroCore.Global.Enumeradores;
 
 namespace ServerZeroCore.Tests
 {
-    /// <summary>
-    /// A stand-in server (stubs/) or local server run as a process on a free port of 127.0.0.1, with its own data folder.
-    /// </summary>
-    public sealed class StandIn : IDisposable
-    {
-        public static readonly string BaseDir = AppDomain.CurrentDomain.BaseDirectory;
-        public static readonly string Stubs = FindStubs();
-        public readonly int Port = FreePort();
-        public readonly string Folder = Path.Combine(Path.GetTempPath(), "szcore-tests", Guid.NewGuid().ToString());
-        private readonly Process Process;
-
-        /// <summary>
-        /// Arguments take {port} and {folder}; returns once the port accepts connections.
-        /// </summary>
-        public StandIn(string program, string arguments, string pythonPath = null)
-        {
-            var info = new ProcessStartInfo(program, arguments.Replace("{port}", Port.ToString()).Replace("{folder}", Folder)) { UseShellExecute = false, RedirectStandardInput = true };
-            if (pythonPath != null) info.EnvironmentVariables["PYTHONPATH"] = pythonPath;
-            Process = Process.Start(info);
-            var until = DateTime.Now.AddSeconds(30);
-            while (DateTime.Now < until && !Process.HasExited)
-            {
-                try { using (new TcpClient("127.0.0.1", Port)) return; }
-                catch (SocketException) { Thread.Sleep(100); }
-            }
-            Dispose();
-            throw new Exception($"{program} {arguments} did not start.");
-        }
-
-        public static int FreePort()
-        {
-            var listener = new TcpListener(IPAddress.Loopback, 0);
-            listener.Start();
-            int port = ((IPEndPoint)listener.LocalEndpoint).Port;
-            listener.Stop();
-            return port;
-        }
-
-        private static string FindStubs()
-        {
-            var dir = new DirectoryInfo(BaseDir);
-            while (!Directory.Exists(Path.Combine(dir.FullName, "stubs"))) dir = dir.Parent;
-            return Path.Combine(dir.FullName, "stubs");
-        }
-
-        public void Dispose()
-        {
-            if (!Process.HasExited) Process.Kill();
-            Process.WaitForExit();
-        }
-    }
-
     /// <summary>
     /// Each task type runs through PerformTask as the monitor runs it (PROGRAMADO, with its schedule and execution record)
     /// against the stand-in of the server it calls.

@@ -645,6 +645,8 @@ namespace DevExpress.XtraEditors
                 building = true;
                 foreach (var b in buttons) { Controls.Remove(b); b.Dispose(); }
                 buttons.Clear();
+                // SelectedIndex follows EditValue, which starts as null: an item whose Value is null is the one selected.
+                if (selected < 0 || selected >= items.Count) selected = items.IndexOf(items.FirstOrDefault(i => i.Value == null));
                 for (int i = 0; i < items.Count; i++)
                 {
                     int index = i;
@@ -653,7 +655,6 @@ namespace DevExpress.XtraEditors
                     buttons.Add(b); Controls.Add(b);
                 }
                 building = false;
-                if (selected >= items.Count) selected = -1;
             }
             for (int i = 0; i < items.Count; i++) { buttons[i].Text = items[i].Description; buttons[i].Enabled = items[i].Enabled; }
             Properties.Appearance.ApplyTo(this);
