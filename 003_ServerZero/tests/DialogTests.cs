@@ -208,6 +208,40 @@ namespace ServerZero.Tests
             }
         }
 
+        [Fact]
+        public void SubtaskConditionIsAdded_AndDroppedWhenAnotherTaskIsPicked()
+        {
+            var bal = UI.NewConfiguration(out var path);
+            string host = bal.InsertTask(new CLS_Task_Info { TaskType = eTipoTarea.MONITOREAR_EQUIPO_EN_RED, TaskDescription = "Equipo", Server = "localhost" });
+            string mail = bal.InsertTask(new CLS_Task_Info { TaskType = eTipoTarea.ENVIAR_CORREO, TaskDescription = "Avisar", EmailTemplateKey = "x" });
+            var list = bal.GetEntityTask(bal.InsertTask(new CLS_Task_Info
+            {
+                TaskType = eTipoTarea.LISTA_DE_TAREAS, TaskDescription = "Lista",
+                TasksList = new System.Collections.Generic.List<CLS_Task_Info.CLS_TaskList_Info> { new CLS_Task_Info.CLS_TaskList_Info { TaskKey = host } }
+            }));
+            using (var form = new ScheduleTaskForm(bal) { TaskInfo = list })
+            {
+                form.Show();
+                UI.DoEvents(100);
+                UI.Get<DevExpress.XtraGrid.Views.Grid.GridView>(form, "TaskgridView").FocusedRowHandle = 0;
+                UI.WhenShown<xSZC210010>(f =>
+                {
+                    UI.Get<ComboBox>(f, "TaskcomboBox").SelectedValue = mail;
+                    UI.Get<DevExpress.XtraEditors.RadioGroup>(f, "ConditionradioGroup").SelectedIndex = 2;
+                    UI.Click(f, "AceptarsimpleButton_Click");
+                });
+                UI.Click(form, "AgregarTareaCondIndsimpleButton_Click");
+                Assert.Equal(1, UI.Get<DataTable>(form, "dtConditionalTasksByTask").Rows.Count);
+
+                UI.Get<ServerZero.Controls.CTRL_Tasks>(form, "TareasctrL_Tasks").SetSelectedTaskKey(host);
+                form.ValidateChildren();
+                UI.Click(form, "AceptarsimpleButton_Click");
+                var saved = new CLS_Configuration_BAL(path).GetEntityScheduledTask(form.ScheduledTaskInfo.Key);
+                Assert.Equal(host, saved.TaskKey);
+                Assert.Empty(saved.ConditionalTasks);
+            }
+        }
+
         [Theory]
         [InlineData(0, ePeriodicidad.FECHA_ESPECIFICA)]
         [InlineData(1, ePeriodicidad.DIARIO)]

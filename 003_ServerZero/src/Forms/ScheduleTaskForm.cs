@@ -848,7 +848,9 @@ namespace ServerZero.Forms
         {
             try
             {
-                // Cleared first so that switching tasks does not accumulate subtask rows.
+                // Cleared first so that switching tasks does not accumulate subtask rows. The
+                // per-subtask conditions are cleared before their parent rows.
+                dtConditionalTasksByTask.Rows.Clear();
                 dtTasks.Rows.Clear();
                 if (TaskInfo.TasksList == null)
                     TaskInfo.TasksList = new List<CLS_Task_Info.CLS_TaskList_Info>();
