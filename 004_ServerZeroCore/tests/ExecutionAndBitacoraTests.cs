@@ -58,6 +58,10 @@ namespace ServerZeroCore.Tests
             Assert.False(ExecutionBal.IsTimeToExecuteTask(daily).IsTimeToExecute);
 
             daily.Frequency = 1;
+            // Run earlier today, before its time: today's slot still comes due.
+            SaveLastRun(daily, DateTime.Now.AddMinutes(-10), ocurrences: 1);
+            Assert.True(ExecutionBal.IsTimeToExecuteTask(daily).IsTimeToExecute);
+
             SaveLastRun(daily, DateTime.Now.AddDays(-1), ocurrences: 2);
             Assert.False(ExecutionBal.IsTimeToExecuteTask(daily).IsTimeToExecute);
         }

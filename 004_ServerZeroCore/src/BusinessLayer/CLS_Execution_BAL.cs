@@ -203,7 +203,7 @@ namespace ServerZeroCore.BusinessLayer
                 Funciones.Log(String.Format("LoadFromDisk: {0}", ex.Message), EventLogEntryType.Error, 0);
             }
             // After an exception this returns null, and the IsTimeToExecute methods below then
-            // throw a NullReferenceException on it.
+            // return null as well.
             return ExecutionInfo;
         }
 
@@ -240,6 +240,10 @@ namespace ServerZeroCore.BusinessLayer
         public CLS_Execution_Info IsTimeToExecuteDateTask(CLS_ScheduledTask_Info ScheduledTask)
         {
             CLS_Execution_Info ExecutionInfo = LoadFile(ScheduledTask.Key);
+            if (ExecutionInfo == null)
+            {
+                return null;
+            }
             // With no pending retry, a dated task runs only once: after LastExecution is recorded,
             // nothing here sets IsTimeToExecute again.
             if (ExecutionInfo.CurrentAttempt <= 0 || ScheduledTask.Retries == 0)
@@ -275,6 +279,10 @@ namespace ServerZeroCore.BusinessLayer
         public CLS_Execution_Info IsTimeToExecuteDailyTask(CLS_ScheduledTask_Info ScheduledTask, bool SaveDefaultExecution = true)
         {
             CLS_Execution_Info ExecutionInfo = LoadFile(ScheduledTask.Key);
+            if (ExecutionInfo == null)
+            {
+                return null;
+            }
 
             DateTime DateNow = DateTime.Now;
             if (ExecutionInfo.CurrentAttempt <= 0 || ScheduledTask.Retries == 0)
@@ -295,9 +303,9 @@ namespace ServerZeroCore.BusinessLayer
                 // The next run is the day of the last run at the task's time of day, moved forward
                 // by Frequency days below when needed.
                 ExecutionInfo.NextExecution = new DateTime(ExecutionInfo.LastExecution.Year, ExecutionInfo.LastExecution.Month, ExecutionInfo.LastExecution.Day, ScheduledTask.Time.Hour, ScheduledTask.Time.Minute, ScheduledTask.Time.Second);
-                // When the last run was today and the task time is still ahead, today's slot is
+                // When the last run was today before the task time, today's slot is
                 // kept; otherwise the next is last day + Frequency.
-                if (ExecutionInfo.LastExecution.Date != DateNow.Date || DateNow.TimeOfDay >= ScheduledTask.Time.TimeOfDay)
+                if (ExecutionInfo.LastExecution.Date != DateNow.Date || ExecutionInfo.LastExecution.TimeOfDay >= ScheduledTask.Time.TimeOfDay)
                 {
                     ExecutionInfo.NextExecution = ExecutionInfo.NextExecution.AddDays(ScheduledTask.Frequency);
                 }
@@ -327,6 +335,10 @@ namespace ServerZeroCore.BusinessLayer
         public CLS_Execution_Info IsTimeToExecuteMonitoringTask(CLS_ScheduledTask_Info ScheduledTask, bool SaveDefaultExecution = true)
         {
             CLS_Execution_Info ExecutionInfo = LoadFile(ScheduledTask.Key);
+            if (ExecutionInfo == null)
+            {
+                return null;
+            }
 
             DateTime DateNow = DateTime.Now;
             if (ExecutionInfo.LastExecution == DateTime.MinValue)
