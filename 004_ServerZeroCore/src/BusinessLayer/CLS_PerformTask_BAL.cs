@@ -732,11 +732,20 @@ namespace ServerZeroCore.BusinessLayer
                             try
                             {
                                 string Description;
+                                Stopwatch WaitWatch = Stopwatch.StartNew();
 
                                 //RESPUESTA A LA SOLICITUD
                                 do
                                 {
                                     Thread.Sleep(100);
+
+                                    // As with a local process, the wait ends at the timeout only when the task is cancelled then.
+                                    if (TaskInfo.KillOnTimeOut && TaskInfo.TimeOut > 0 && WaitWatch.ElapsedMilliseconds >= TaskInfo.TimeOut * 60000L)
+                                    {
+                                        result.TimeOut = true;
+                                        Description = "La aplicación remota tardó mucho en responder. Tiempo de espera agotado por configuración de usuario.";
+                                        break;
+                                    }
 
                                     //SI EL CLIENTE SE DESCONECTÓ DURANTE LA ESPERA
                                     CLS_ConnectedClient_Info ClientSearch = Server.ConnectedClientBal.FindClient(ClientAppId, null);
