@@ -82,7 +82,7 @@ namespace ServerZeroCore.Tests
                     string notify = config.InsertTask(new CLS_Task_Info
                     {
                         TaskType = eTipoTarea.ENVIAR_NOTIFICACION_PUSH, TaskDescription = "Aviso", Authorization = "clave-rest", AppId = "app-1",
-                        Message = "Revisión terminada", Title = "ServerZero", Description = "Equipos", Parameters = "Alta", Index = 2,
+                        Message = "Revisión \"nocturna\" terminada", Title = "ServerZero \\ Producción", Description = "Equipos", Parameters = "Alta", Index = 2,
                         User = "jugador-1" + Environment.NewLine + "jugador-2"
                     });
 
@@ -93,7 +93,7 @@ namespace ServerZeroCore.Tests
                     var notification = (Dictionary<string, object>)received["notification"];
                     var data = (Dictionary<string, object>)notification["data"];
                     var task = (Dictionary<string, object>)((System.Collections.ArrayList)data["procesos"]).Cast<object>().Single();
-                    Assert.Equal(("Basic clave-rest", "app-1", "Revisión terminada", "ServerZero"), (received["authorization"], notification["app_id"], ((Dictionary<string, object>)notification["contents"])["es"], data["titulo"]));
+                    Assert.Equal(("Basic clave-rest", "app-1", "Revisión \"nocturna\" terminada", "ServerZero \\ Producción"), (received["authorization"], notification["app_id"], ((Dictionary<string, object>)notification["contents"])["es"], data["titulo"]));
                     Assert.Equal(new object[] { "jugador-1", "jugador-2" }, ((System.Collections.ArrayList)notification["include_player_ids"]).ToArray());
                     Assert.Equal((host, true), (task["tarea"], task["tareaCorrecta"]));
                 }
