@@ -353,7 +353,7 @@ namespace ServerZeroCore.BusinessLayer
                     string jsonMessage = CLS_Json.SerializeObject(
                         new CLS_ServerZeroClient.MessageType()
                         {
-                            Type = CLS_ServerZeroClient.eMessageType.Response,
+                            Type = CLS_ServerZeroClient.eMessageType.Request,
                             Data = CLS_Json.SerializeObject(request)
                         }
                     );
