@@ -44,6 +44,11 @@ namespace ServerZeroCore.Tests
             var third = new CLS_Configuration_BAL(path);
             Assert.Equal("BD 2", third.GetEntityTask(dbKey).TaskDescription);
             Assert.Null(third.GetEntityTask(hostKey));
+
+            // While another program holds the file, it is not read as empty, so no save can overwrite it.
+            using (File.Open(Path.Combine(path, "ServerZeroConfig.xml"), FileMode.Open, FileAccess.Read, FileShare.None))
+                Assert.ThrowsAny<Exception>(() => new CLS_Configuration_BAL(path));
+            Assert.Equal("BD 2", new CLS_Configuration_BAL(path).GetEntityTask(dbKey).TaskDescription);
         }
 
         [Fact]

@@ -109,7 +109,8 @@ namespace ServerZeroCore.DataLayer
                     }
                     catch (IOException)
                     {
-                        //Nada se hace
+                        //Se propaga el error para no sobrescribir el archivo
+                        throw;
                     }
                     catch (Exception)
                     {
