@@ -40,7 +40,7 @@ namespace ServerZeroCore.EntityObjects
             public const string ProjectId = "ProjectId";
             public const string TimeOut = "TimeOut";
             public const string KillOnTimeOut = "KillOnTimeOut";
-            public const string RemoteExecution = "KillOnTimeOut";
+            public const string RemoteExecution = "RemoteExecution";
             public const string URL = "URL";
 
             public class TaskList
