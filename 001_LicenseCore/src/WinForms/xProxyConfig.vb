@@ -2,7 +2,7 @@ Namespace WinForms
 Public Class xProxyConfig
 
 
-    Private Sub xFrmSaveAs_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
+    Private Sub xProxyConfig_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
         ' bStart is cleared on first entry, so this setup runs only on the first Load.
         If bStart Then
             bStart = False
