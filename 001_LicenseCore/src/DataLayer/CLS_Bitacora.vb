@@ -62,30 +62,26 @@ Namespace DataLayer
         ''' 100. Both dates are compared by day with the ends included, newest first.
         ''' </summary>
         Public Function GetSimpleReport(ByVal InitialDate As Date, ByVal FinalDate As Date) As DataTable
-            Dim dt As DataTable
             ' dateadd/datediff strips the time from FHABITA. The '/' in the format string is the
             ' current culture's date separator.
-            dt = SqlHelper.ExecuteDatatable("SELECT b.*, p.nombrepw" & _
+            Return SqlHelper.ExecuteDatatable("SELECT b.*, p.nombrepw" & _
                             " FROM dbBITACORA b, " & LORVAVEX.EVRERA.GLOBAL.CONFIG.DbPass & "..dbTABPASS p" & _
                             " WHERE b.USERBITA=p.ID and b.TIPOBITA < 100" & _
                             " AND dateadd(dd, datediff(dd, 0, b.FHABITA), 0) between '" & Format(InitialDate, "MM/dd/yyyy") & "'" & _
                             " and '" & Format(FinalDate, "MM/dd/yyyy") & "' order by b.FHABITA desc;", Me.ConnectionString)
-            Return dt
         End Function
         ''' <summary>
         ''' Same filter limited to one user. There is no ORDER BY, so row order is left to the
         ''' server.
         ''' </summary>
         Public Function GetSimpleReport(ByVal InitialDate As Date, ByVal FinalDate As Date, ByVal UserId As String) As DataTable
-            Dim dt As DataTable
-            dt = SqlHelper.ExecuteDatatable("SELECT b.*, p.nombrepw" & _
+            Return SqlHelper.ExecuteDatatable("SELECT b.*, p.nombrepw" & _
                             " FROM dbBITACORA b, " & LORVAVEX.EVRERA.GLOBAL.CONFIG.DbPass & "..dbTABPASS p" & _
                             " WHERE b.USERBITA=p.ID and b.TIPOBITA < 100" & _
                             " AND dateadd(dd, datediff(dd, 0, b.FHABITA), 0) between '" & Format(InitialDate, "MM/dd/yyyy") & "'" & _
                             " and '" & Format(FinalDate, "MM/dd/yyyy") & "'" & _
                             " and UserBita = '" & Funciones.sqlEscape(UserId) & "'" & _
                             ";", Me.ConnectionString)
-            Return dt
         End Function
         ''' <summary>
         ''' Verifica la existencia de un registro en la bitácora.
