@@ -747,7 +747,7 @@ Public Class CLS_USUARIO
 
     Public Function GetUserDataBaseFields(ByVal PassConnectionString As String) As List(Of String)
         Dim sql = String.Format("select COLUMN_NAME from information_schema.columns where TABLE_NAME = 'dbTABPASS'")
-        Dim FieldsTable = SqlHelper.ExecuteDatatable(CStr(sql), PassConnectionString)
+        Dim FieldsTable = SqlHelper.ExecuteDatatable(sql, PassConnectionString)
         Dim FieldNames As New List(Of String)
         If Not FieldsTable Is Nothing AndAlso FieldsTable.Rows.Count > 0 Then
             For Each field As DataRow In FieldsTable.Rows
@@ -1049,7 +1049,7 @@ Public Class CLS_USUARIO
             Dim m_DIAN3 As String = "*******"
 
             If CONFIG IsNot Nothing AndAlso Not String.IsNullOrEmpty(CONFIG.CONN_STRING_PASS) Then
-                dtGroups = SqlHelper.ExecuteDatatable(CStr(sql), CONFIG.CONN_STRING_PASS)
+                dtGroups = SqlHelper.ExecuteDatatable(sql, CONFIG.CONN_STRING_PASS)
 
                 If Not dtGroups Is Nothing Then
                     If dtGroups.Rows.Count > 0 Then
@@ -1351,7 +1351,7 @@ Public Class CLS_USUARIO
             Dim m_DIAN3 As String = "*******"
 
             If CONFIG IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(CONFIG_CORP.DbMinetraConnectionString) Then
-                dtGroups = SqlHelper.ExecuteDatatable(CStr(sql), CONFIG_CORP.DbMinetraConnectionString)
+                dtGroups = SqlHelper.ExecuteDatatable(sql, CONFIG_CORP.DbMinetraConnectionString)
 
                 If Not dtGroups Is Nothing Then
                     If dtGroups.Rows.Count > 0 Then
