@@ -1345,9 +1345,7 @@ Public NotInheritable Class Funciones
 
         sqlStr = String.Format("SELECT COUNT(MCVEDES77) FROM dbMENSAJES WHERE MCVEDES77={0} AND MSTATUS77='N' AND MTIPO__77='M';", CLng(nUsrId))
 
-        Dim newMsg As Integer = DataAccess.SqlHelper.ExecuteScalar(sqlStr, [GLOBAL].CONFIG.PassConnectionString)
-
-        Return newMsg
+        Return DataAccess.SqlHelper.ExecuteScalar(sqlStr, [GLOBAL].CONFIG.PassConnectionString)
 
     End Function
 
@@ -1357,9 +1355,7 @@ Public NotInheritable Class Funciones
         Dim sqlStr As String = String.Format("SELECT ID FROM dbMENSAJES WHERE (MCVEDES77={0} AND MTIPO__77='A') AND ((MFHAINI77 < '{1}') OR (MFHAINI77 = '{1}' AND MHRACAP77<='{2}'));",
                                              CLng(nUsrId), Format(DateTime.Now, "MM/dd/yyyy"), Hora_)
 
-        Dim dtBanderas As DataTable = DataAccess.SqlHelper.ExecuteDatatable(sqlStr, [GLOBAL].CONFIG.PassConnectionString)
-
-        Return dtBanderas
+        Return DataAccess.SqlHelper.ExecuteDatatable(sqlStr, [GLOBAL].CONFIG.PassConnectionString)
 
     End Function
 

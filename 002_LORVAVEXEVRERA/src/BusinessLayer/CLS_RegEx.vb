@@ -123,8 +123,7 @@ Namespace BusinessLayer
                     Dim regex_ As New Regex(Regex)
                     ' Every match of the supplied pattern is removed, and characters outside it
                     ' are kept.
-                    Dim Result As String = regex_.Replace(Normalized, "")
-                    Return Result
+                    Return regex_.Replace(Normalized, "")
                 End If
                 Return Value
             Catch ex As Exception

@@ -203,8 +203,7 @@ Public Class CLS_GROUP
 	Private Function GetGroupIdByName(Code As String) As Integer
 		' top 1 picks a single ID when several rows share the name.
 		Dim cSQl As String = $"select top 1 ID from dbGroups  where GROUP_NAME = '{SqlStr(Code)}'"
-		Dim id As Integer = SqlHelper.ExecuteScalar(cSQl, CONFIG.CONN_STRING_PASS)
-		Return id
+		Return SqlHelper.ExecuteScalar(cSQl, CONFIG.CONN_STRING_PASS)
 	End Function
 #End Region
 

@@ -122,8 +122,7 @@ Namespace Classes
                                     "SELECT @@IDENTITY As 'Identity'"
                 ' The value is the new ID, not a record count. If an error occurs, the message is
                 ' shown and the function returns 0, the Integer default.
-                Dim noRecords As Integer = CInt(SqlHelper.ExecuteScalar(sql, CONFIG.CONN_STRING_SIST))
-                Return noRecords
+                Return CInt(SqlHelper.ExecuteScalar(sql, CONFIG.CONN_STRING_SIST))
             Catch ex As Exception
                 MessageBox.Show("Insert: " & ex.Message)
             End Try
@@ -145,8 +144,7 @@ Namespace Classes
                                       "PERMIT00=" & Me.PERITEM00.ToString & "," & _
                                       "SISTEM00=" & Me.SISITEM00.ToString & _
                                       " WHERE ID=" & Me.m_ID & ";"
-                Dim noRecords As Integer = SqlHelper.ExecuteNonQuery(sql, CONFIG.CONN_STRING_SIST)
-                Return noRecords
+                Return SqlHelper.ExecuteNonQuery(sql, CONFIG.CONN_STRING_SIST)
             Catch ex As Exception
                 MessageBox.Show("Update: " & ex.Message)
             End Try

@@ -209,8 +209,7 @@ Public Class CLS_PERMISOS
         Try
             sql = "SELECT * FROM dbPERMISOS WHERE CVESIST=" & nIDSIST.ToString & " and permiso=" & PermitId & ";"
 
-            Dim mTABLEPERMISOS As DataTable = DataAccess.SqlHelper.ExecuteDatatable(sql , [GLOBAL].CONFIG.CONN_STRING_PASS)
-            Return mTABLEPERMISOS
+            Return DataAccess.SqlHelper.ExecuteDatatable(sql , [GLOBAL].CONFIG.CONN_STRING_PASS)
         Catch ex As Exception
             MessageBox.Show("Error en GetPermitById_:" & ex.Message)
         End Try

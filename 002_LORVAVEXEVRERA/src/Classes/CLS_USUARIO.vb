@@ -689,9 +689,7 @@ Public Class CLS_USUARIO
             User.UseEmail = Me.m_UseEmail
             User.GroupId = m_GroupId
 
-            Dim rtnValue As Integer = MinetraWS.SaveUser(RelationData, User, License)
-
-            Return rtnValue
+            Return MinetraWS.SaveUser(RelationData, User, License)
 
         Catch ex As Exception
             MessageBox.Show("Error en CLS_USUARIO.ImportToDbMinetraWS: " & ex.Message)
@@ -773,8 +771,7 @@ Public Class CLS_USUARIO
                 Dim DT = SqlHelper.ExecuteDatatable(Q, PassConnectionString)
 
                 If DT IsNot Nothing AndAlso DT.Rows.Count > 0 Then
-                    Dim Password As String = DT.Rows(0)("PASET")
-                    Return Password
+                    Return DT.Rows(0)("PASET")
                 Else
                     Throw New Exception("Email no registrado a ningún usuario.")
                 End If
