@@ -397,15 +397,15 @@ Public Class Calculadora
         btnAceptar.Focus()
     End Sub
 
-    Private Sub btn1_GotFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn7.GotFocus
+    Private Sub btn7_GotFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn7.GotFocus
         btnAceptar.Focus()
     End Sub
 
-    Private Sub btn2_GotFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn8.GotFocus
+    Private Sub btn8_GotFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn8.GotFocus
         btnAceptar.Focus()
     End Sub
 
-    Private Sub btn3_GotFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn9.GotFocus
+    Private Sub btn9_GotFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn9.GotFocus
         btnAceptar.Focus()
     End Sub
 
@@ -445,19 +445,19 @@ Public Class Calculadora
         btnAceptar.Focus()
     End Sub
 
-    Private Sub btnplus_GotFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btndiv.GotFocus
+    Private Sub btndiv_GotFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btndiv.GotFocus
         btnAceptar.Focus()
     End Sub
 
-    Private Sub btnminus_GotFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnmulti.GotFocus
+    Private Sub btnmulti_GotFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnmulti.GotFocus
         btnAceptar.Focus()
     End Sub
 
-    Private Sub btnmulti_GotFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnminus.GotFocus
+    Private Sub btnminus_GotFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnminus.GotFocus
         btnAceptar.Focus()
     End Sub
 
-    Private Sub btndiv_GotFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnplus.GotFocus
+    Private Sub btnplus_GotFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnplus.GotFocus
         btnAceptar.Focus()
     End Sub
 
