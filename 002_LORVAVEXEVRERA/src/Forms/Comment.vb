@@ -9,7 +9,7 @@ Public Class Comment
     Public userInitials As String
     Dim prevComments As String
 
-    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReturn.Click
+    Private Sub btnReturn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReturn.Click
         Me.Dispose()
     End Sub
 

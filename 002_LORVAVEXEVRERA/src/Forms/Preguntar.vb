@@ -569,7 +569,7 @@ Public Class Preguntar
         MyBase.Dispose()
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles btnComments.Click
+    Private Sub btnComments_Click(sender As Object, e As EventArgs) Handles btnComments.Click
         Dim frm As New Comment
         frm.txtQSubject.Text = Me.lblSistema.Text.Trim
         frm.txtQDesc.Text = Me.txtDescripcion.Text.Trim
