@@ -86,7 +86,7 @@ Partial Public Class CTRL_LoadingSplash
             CalculateCenter()
             ' Without this, the overlay keeps its first position when the parent is resized.
             If HandleParentSize Then
-                AddHandler CType(Me.Parent, Control).ClientSizeChanged, AddressOf Parent_ClientSizeChanged
+                AddHandler Me.Parent.ClientSizeChanged, AddressOf Parent_ClientSizeChanged
             End If
         End If
         CaptionLabelControl.Appearance.TextOptions.HAlignment = TextAlign

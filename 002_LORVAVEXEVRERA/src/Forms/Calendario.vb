@@ -16,7 +16,7 @@ Public Class Calendario
         ' Only Enter (bAceptar) hands the date over; Esc leaves the caller's value.
         If Not (obj Is Nothing) And bAceptar Then
             If obj.GetType Is txt.GetType Then
-                obj.text = calCalendario.SelectionStart.ToShortDateString().ToString()
+                obj.text = calCalendario.SelectionStart.ToShortDateString()
             ElseIf obj.GetType Is dtp.GetType Then
                 obj.value = calCalendario.SelectionStart
             End If

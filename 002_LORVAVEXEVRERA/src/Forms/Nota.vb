@@ -209,7 +209,7 @@ Public Class Nota
             cl.SetConnection_([GLOBAL].CONFIG.CONN_STRING_PASS)
             cl.SetDataAdapter_("SELECT * FROM dbNOTA_NN WHERE FORMA='" & Replace(dsKEY(0), "'", "''") & "' AND CONTROL='" & Replace(dsKEY(1), "'", "''") & "';")
             ds = New DataSet
-            CType(cl.DataAdapter, System.Data.Common.DbDataAdapter).Fill(ds)
+            cl.DataAdapter.Fill(ds)
             If Not ds Is Nothing Then
                 If ds.Tables(0).Rows.Count > 0 Then
                     If ds.Tables(0).Rows(0).Item("DESCRIPCION") <> String.Empty Then

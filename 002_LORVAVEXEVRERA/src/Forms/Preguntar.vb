@@ -121,7 +121,7 @@ Public Class Preguntar
         Dim flag As Boolean = False
         Do Until flag Or ctr >= Me.RdoButtons.GetLength(0)
             If Not Me.RdoButtons(ctr) Is Nothing Then
-                If CType(Me.RdoButtons(ctr), RadioButton).Checked Then
+                If Me.RdoButtons(ctr).Checked Then
                     flag = True
                     Seleccionado = ctr
                 End If
