@@ -322,12 +322,10 @@ Public Class CLS_MENSAJE
         Try
 
             Dim strQry As String
-            Dim dtBanderaJob As DataTable
 
             strQry = "SELECT * FROM dbMENSAJES WHERE MTIPO__77='M' AND MCVEDES77=" & IdUser.ToString & " ORDER BY MSTATUS77 ASC;"
 
-            dtBanderaJob = DataAccess.SqlHelper.ExecuteDatatable(strQry, CONFIG.CONN_STRING_PASS)
-            dtMensajes = dtBanderaJob
+            dtMensajes = DataAccess.SqlHelper.ExecuteDatatable(strQry, CONFIG.CONN_STRING_PASS)
 
         Catch ex As Exception
             MessageBox.Show("GetAllMessageByUser_: " & ex.Message)
@@ -401,12 +399,10 @@ Public Class CLS_MENSAJE
         Try
 
             Dim strQry As String
-            Dim dtBanderaJob As DataTable
 
             strQry = "SELECT * FROM dbMENSAJES WHERE MTIPO__77='A' AND MCVEDES77=" & IdUser.ToString & " ORDER BY MFHAINI77 ASC;"
 
-            dtBanderaJob = DataAccess.SqlHelper.ExecuteDatatable(strQry, CONFIG.CONN_STRING_PASS)
-            dtMensajes = dtBanderaJob
+            dtMensajes = DataAccess.SqlHelper.ExecuteDatatable(strQry, CONFIG.CONN_STRING_PASS)
 
         Catch ex As Exception
             MessageBox.Show("GetAllMessageByUser_: " & ex.Message)

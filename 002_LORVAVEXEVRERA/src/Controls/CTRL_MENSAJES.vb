@@ -382,7 +382,6 @@ Public Class CTRL_MENSAJES
         Try
             Dim str As String
             Dim NewMessage As String
-            Dim result As Integer
 
             ' Sustituir caracteres de terminador de linea en el texto
             str = mMSG.Linea1
@@ -393,9 +392,7 @@ Public Class CTRL_MENSAJES
             ' enviando correo
             Dim SenderInfo As String = "Correo interno ORBITEL. De: " & mMSG.Sender & " Fecha: " & mMSG.Fecha.ToString
 
-            result = Funciones.SendMail(SenderInfo, eMailAddress, NewMessage)
-
-            Return result
+            Return Funciones.SendMail(SenderInfo, eMailAddress, NewMessage)
         Catch ex As Exception
             MessageBox.Show("CTRL_MENSAJES.SendMail_: " & ex.Message)
             Return -1

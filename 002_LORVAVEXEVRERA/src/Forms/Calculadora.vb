@@ -351,8 +351,7 @@ Public Class Calculadora
     Private Sub btnbacks_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnbacks.Click
         ' Removes the last character. An empty display stays empty.
         If Len(txtdisplay.Text) > 0 Then
-            Dim copia As String = txtdisplay.Text.Substring(0, txtdisplay.Text.Length - 1)
-            txtdisplay.Text = copia
+            txtdisplay.Text = txtdisplay.Text.Substring(0, txtdisplay.Text.Length - 1)
         Else
             txtdisplay.Text = ""
         End If

@@ -359,10 +359,9 @@ Public Class ayuda
     End Sub
 
     Private Sub ucrGrid_GridEnterPressed_(ByVal sender As Object, ByVal e As System.EventArgs) Handles ucrGrid.GridEnterPressed_
-        Dim row As DataRow = ucrGrid.RowSelected
         ' The confirmed row is stored before the form is disposed, so SelectedRow still returns it
         ' after the dialog closes.
-        Me._ROW = row
+        Me._ROW = ucrGrid.RowSelected
         Me.Dispose()
     End Sub
 End Class

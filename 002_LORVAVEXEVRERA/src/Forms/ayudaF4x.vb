@@ -211,14 +211,11 @@ Public Class ayudaF4x
         ' Only the word after the last space is stored on this call. Apalabra2 and Apalabra3 keep
         ' the values stored on earlier calls.
         If contadore = 1 Then
-            Dim m_txt2 As String = Strings(1)
-            Apalabra2 = EscaparLike_(m_txt2)
+            Apalabra2 = EscaparLike_(Strings(1))
         ElseIf contadore = 2 Then
-            Dim m_txt3 As String = Strings(2)
-            Apalabra3 = EscaparLike_(m_txt3)
+            Apalabra3 = EscaparLike_(Strings(2))
         ElseIf contadore = 3 Then
-            Dim m_txt4 As String = Strings(3)
-            Apalabra4 = EscaparLike_(m_txt4)
+            Apalabra4 = EscaparLike_(Strings(3))
         End If
 
         Dim m_name_campo As String

@@ -279,20 +279,15 @@ Public Class ayudaF4x__CxC
         ' Only the last word is stored on each change. Earlier words keep the value they got when
         ' they were the last word typed. Typing word by word fills Apalabra2..6 in order.
         If contadore = 1 Then
-            Dim Bpalabra As String = palabras(1)
-            Apalabra2 = Bpalabra
+            Apalabra2 = palabras(1)
         ElseIf contadore = 2 Then
-            Dim Cpalabra As String = palabras(2)
-            Apalabra3 = Cpalabra
+            Apalabra3 = palabras(2)
         ElseIf contadore = 3 Then
-            Dim Dpalabra As String = palabras(3)
-            Apalabra4 = Dpalabra
+            Apalabra4 = palabras(3)
         ElseIf contadore = 4 Then
-            Dim Epalabra As String = palabras(4)
-            Apalabra5 = Epalabra
+            Apalabra5 = palabras(4)
         ElseIf contadore = 5 Then
-            Dim Fpalabra As String = palabras(5)
-            Apalabra6 = Fpalabra
+            Apalabra6 = palabras(5)
         End If
 
         Dim campo As String
