@@ -479,9 +479,9 @@ Public Class ayudaF4x__CxC
 
         dtColumnas = nCOLUMNAS
 
-        Dim hasScrolBar As Integer = IIf(ucrGrid.VerticalScrollBarVisible, SystemInformation.VerticalScrollBarWidth, 0)
+        Dim scrollBarWidth As Integer = IIf(ucrGrid.VerticalScrollBarVisible, SystemInformation.VerticalScrollBarWidth, 0)
 
-        Dim gridHeight = (ucrGrid.ClientSize.Width - hasScrolBar) - 4 ' (2 for grid client rect, 2 for the padding)
+        Dim gridWidth = (ucrGrid.ClientSize.Width - scrollBarWidth) - 4 ' (2 for grid client rect, 2 for the padding)
 
         Dim colWidth As Integer = IIf(ucrGrid.TableStyles(0).RowHeadersVisible, ucrGrid.TableStyles(0).RowHeaderWidth, 0)
 
@@ -491,9 +491,9 @@ Public Class ayudaF4x__CxC
             colWidth += ucrGrid.TableStyles(0).GridColumnStyles(i).Width
         Next
 
-        If colWidth < gridHeight Then
+        If colWidth < gridWidth Then
 
-            remainingWidth = gridHeight - colWidth
+            remainingWidth = gridWidth - colWidth
             Dim orginalWidth As Integer = ucrGrid.TableStyles(0).GridColumnStyles(dtColumnas - 1).Width
             If remainingWidth > orginalWidth Then
                 ucrGrid.TableStyles(0).GridColumnStyles(dtColumnas - 1).Width = remainingWidth
