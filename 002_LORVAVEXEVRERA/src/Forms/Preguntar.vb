@@ -121,7 +121,7 @@ Public Class Preguntar
         Dim flag As Boolean = False
         Do Until flag Or ctr >= Me.RdoButtons.GetLength(0)
             If Not Me.RdoButtons(ctr) Is Nothing Then
-                If CType(Me.RdoButtons(ctr), RadioButton).Checked Then
+                If Me.RdoButtons(ctr).Checked Then
                     flag = True
                     Seleccionado = ctr
                 End If
@@ -569,7 +569,7 @@ Public Class Preguntar
         MyBase.Dispose()
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles btnComments.Click
+    Private Sub btnComments_Click(sender As Object, e As EventArgs) Handles btnComments.Click
         Dim frm As New Comment
         frm.txtQSubject.Text = Me.lblSistema.Text.Trim
         frm.txtQDesc.Text = Me.txtDescripcion.Text.Trim

@@ -279,20 +279,15 @@ Public Class ayudaF4x__CxC
         ' Only the last word is stored on each change. Earlier words keep the value they got when
         ' they were the last word typed. Typing word by word fills Apalabra2..6 in order.
         If contadore = 1 Then
-            Dim Bpalabra As String = palabras(1)
-            Apalabra2 = Bpalabra
+            Apalabra2 = palabras(1)
         ElseIf contadore = 2 Then
-            Dim Cpalabra As String = palabras(2)
-            Apalabra3 = Cpalabra
+            Apalabra3 = palabras(2)
         ElseIf contadore = 3 Then
-            Dim Dpalabra As String = palabras(3)
-            Apalabra4 = Dpalabra
+            Apalabra4 = palabras(3)
         ElseIf contadore = 4 Then
-            Dim Epalabra As String = palabras(4)
-            Apalabra5 = Epalabra
+            Apalabra5 = palabras(4)
         ElseIf contadore = 5 Then
-            Dim Fpalabra As String = palabras(5)
-            Apalabra6 = Fpalabra
+            Apalabra6 = palabras(5)
         End If
 
         Dim campo As String
@@ -484,9 +479,9 @@ Public Class ayudaF4x__CxC
 
         dtColumnas = nCOLUMNAS
 
-        Dim hasScrolBar As Integer = IIf(ucrGrid.VerticalScrollBarVisible, SystemInformation.VerticalScrollBarWidth, 0)
+        Dim scrollBarWidth As Integer = IIf(ucrGrid.VerticalScrollBarVisible, SystemInformation.VerticalScrollBarWidth, 0)
 
-        Dim gridHeight = (ucrGrid.ClientSize.Width - hasScrolBar) - 4 ' (2 for grid client rect, 2 for the padding)
+        Dim gridWidth = (ucrGrid.ClientSize.Width - scrollBarWidth) - 4 ' (2 for grid client rect, 2 for the padding)
 
         Dim colWidth As Integer = IIf(ucrGrid.TableStyles(0).RowHeadersVisible, ucrGrid.TableStyles(0).RowHeaderWidth, 0)
 
@@ -496,9 +491,9 @@ Public Class ayudaF4x__CxC
             colWidth += ucrGrid.TableStyles(0).GridColumnStyles(i).Width
         Next
 
-        If colWidth < gridHeight Then
+        If colWidth < gridWidth Then
 
-            remainingWidth = gridHeight - colWidth
+            remainingWidth = gridWidth - colWidth
             Dim orginalWidth As Integer = ucrGrid.TableStyles(0).GridColumnStyles(dtColumnas - 1).Width
             If remainingWidth > orginalWidth Then
                 ucrGrid.TableStyles(0).GridColumnStyles(dtColumnas - 1).Width = remainingWidth
