@@ -255,34 +255,34 @@ namespace ServerZero.Forms
         {
             switch (TaskType)
             {
-                case eTipoTarea.CriteriosCantidad:
+                case eTipoTarea.EJECUTAR_APLICACION:
                     PerformTaskForm(new xSZC500010(ConfigurationBal), TaskInfo, Parent);
                     break;
-                case eTipoTarea.CriteriosFecha:
+                case eTipoTarea.LISTA_DE_TAREAS:
                     PerformTaskForm(new TaskListRunForm(ConfigurationBal), TaskInfo, Parent);
                     break;
-                case eTipoTarea.EliminarCriterios:
+                case eTipoTarea.ENVIAR_CORREO:
                     PerformTaskForm(new SendMailTaskForm(ConfigurationBal), TaskInfo, Parent);
                     break;
-                case eTipoTarea.EliminarReportes:
+                case eTipoTarea.ENVIAR_NOTIFICACION_PUSH:
                     PerformTaskForm(new PushNotificationTaskForm(ConfigurationBal), TaskInfo, Parent);
                     break;
-                case eTipoTarea.MasterPolitico:
+                case eTipoTarea.MONITOREAR_APLICACION:
                     PerformTaskForm(new MonitorApplicationForm(ConfigurationBal), TaskInfo, Parent);
                     break;
-                case eTipoTarea.MasterPoliticoCombinar:
+                case eTipoTarea.MONITOREAR_BASE_DE_DATOS:
                     PerformTaskForm(new DatabaseMonitorForm(ConfigurationBal), TaskInfo, Parent);
                     break;
-                case eTipoTarea.ObtenerCriterios:
+                case eTipoTarea.MONITOREAR_EQUIPO_EN_RED:
                     PerformTaskForm(new MonitorHostTaskForm(ConfigurationBal), TaskInfo, Parent);
                     break;
-                case eTipoTarea.ReportesCarteraPolitica:
+                case eTipoTarea.EJECUTAR_PROCESO:
                     PerformTaskForm(new ExecuteProcessForm(ConfigurationBal), TaskInfo, Parent);
                     break;
-                case eTipoTarea.ReportesGlobal:
+                case eTipoTarea.SOLICITUD_DE_NOTIFICACION:
                     PerformTaskForm(new AliasNotificationForm(ConfigurationBal), TaskInfo, Parent);
                     break;
-                case eTipoTarea.ReportesPolitico:
+                case eTipoTarea.SOLICITUD_DE_NOTIFICACION_POR_WEB_SERVICE:
                     PerformTaskForm(new WebServiceNotificationForm(ConfigurationBal), TaskInfo, Parent);
                     break;
                 // Choosing no type is a valid outcome and opens nothing.
