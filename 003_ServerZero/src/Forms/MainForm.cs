@@ -850,7 +850,7 @@ namespace ServerZero.Forms
                 if (e.Action == System.Data.DataRowAction.Delete)
                 {
 					ServerZeroCore.EntityObjects.CLS_Task_Info taskInfo = ConfigurationBal.GetEntityTask(e.Row.TaskKey);
-					if (taskInfo.TaskType == ServerZeroCore.Global.Enumeradores.eTipoTarea.Monitoreo)
+					if (taskInfo.TaskType == ServerZeroCore.Global.Enumeradores.eTipoTarea.MONITOREAR_APLICACION)
 					{
 						Funciones.SendMonitoringStatus(ConfigurationBal, Client, taskInfo, false);
 					}
@@ -876,7 +876,7 @@ namespace ServerZero.Forms
                 if (e.Action == System.Data.DataRowAction.Add || e.Action == System.Data.DataRowAction.Change)
                 {
 					ServerZeroCore.EntityObjects.CLS_Task_Info taskInfo = ConfigurationBal.GetEntityTask(e.Row.TaskKey);
-					if (taskInfo.TaskType == ServerZeroCore.Global.Enumeradores.eTipoTarea.Monitoreo)
+					if (taskInfo.TaskType == ServerZeroCore.Global.Enumeradores.eTipoTarea.MONITOREAR_APLICACION)
 					{
 						Funciones.SendMonitoringStatus(ConfigurationBal, Client, taskInfo);
 					}
