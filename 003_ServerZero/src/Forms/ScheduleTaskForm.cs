@@ -908,7 +908,7 @@ namespace ServerZero.Forms
             {
                 // Condition is unboxed straight from the column, so the Condition column must hold
                 // an int.
-                CLS_ConditionalTask_Info iConditionalTaskInfo = new()
+                return new CLS_ConditionalTask_Info()
                 {
                     Key = ConditionalTaskRow["Key"].ToString(),
                     ScheduledTaskKey = ConditionalTaskRow["ScheduledTaskKey"].ToString(),
@@ -916,7 +916,6 @@ namespace ServerZero.Forms
                     Condition = (eTaskStatus)ConditionalTaskRow["Condition"],
                     TaskListItemKey = ConditionalTaskRow["TaskListItemKey"].ToString()
                 };
-                return iConditionalTaskInfo;
             }
             catch (Exception ae)
             {
@@ -930,8 +929,7 @@ namespace ServerZero.Forms
             // instead.
             if (e.Column.FieldName == FieldName)
             {
-                var iDataRow = view.GetRowCellValue(e.RowHandle, TaskTypeFieldName);
-                int TaskType = (int)iDataRow;
+                int TaskType = (int)view.GetRowCellValue(e.RowHandle, TaskTypeFieldName);
                 TextEditViewInfo iTextEditViewInfo = (e.Cell as GridCellInfo).ViewInfo as TextEditViewInfo;
                 if (iTextEditViewInfo != null)
                 {

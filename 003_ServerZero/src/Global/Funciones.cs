@@ -237,7 +237,7 @@ namespace ServerZero.Global
         {
             try
             {
-                ImageComboBoxItem[] m_ImageComboBoxItem = {
+                return new ImageComboBoxItem[] {
                     //1
                     new ImageComboBoxItem("Ejecutar aplicación", 1, 0),
                     //2
@@ -259,8 +259,6 @@ namespace ServerZero.Global
                     //10
                     new ImageComboBoxItem("Solicitud de notificación por web service", 10, 9),
                 };
-
-                return m_ImageComboBoxItem;
             }
             catch (Exception ex)
             {
