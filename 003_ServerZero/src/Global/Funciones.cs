@@ -239,25 +239,25 @@ namespace ServerZero.Global
             {
                 return new ImageComboBoxItem[] {
                     //1
-                    new ImageComboBoxItem("Ejecutar aplicación", 1, 0),
+                    new ImageComboBoxItem("Ejecutar aplicación", (int)Enumeradores.eTipoTarea.EJECUTAR_APLICACION, 0),
                     //2
-                    new ImageComboBoxItem("Ejecutar lista de tareas", 2, 1),
+                    new ImageComboBoxItem("Ejecutar lista de tareas", (int)Enumeradores.eTipoTarea.LISTA_DE_TAREAS, 1),
                     //3
-                    new ImageComboBoxItem("Enviar correo", 3, 2),
+                    new ImageComboBoxItem("Enviar correo", (int)Enumeradores.eTipoTarea.ENVIAR_CORREO, 2),
                     //4
-                    new ImageComboBoxItem("Enviar notificación push", 4, 3),
+                    new ImageComboBoxItem("Enviar notificación push", (int)Enumeradores.eTipoTarea.ENVIAR_NOTIFICACION_PUSH, 3),
                     //5
-                    new ImageComboBoxItem("Monitorear aplicación", 5, 4),
+                    new ImageComboBoxItem("Monitorear aplicación", (int)Enumeradores.eTipoTarea.MONITOREAR_APLICACION, 4),
                     //6
-                    new ImageComboBoxItem("Monitorear base de datos", 6, 5),
+                    new ImageComboBoxItem("Monitorear base de datos", (int)Enumeradores.eTipoTarea.MONITOREAR_BASE_DE_DATOS, 5),
                     //7
-                    new ImageComboBoxItem("Monitorear equipo en red", 7, 6),
+                    new ImageComboBoxItem("Monitorear equipo en red", (int)Enumeradores.eTipoTarea.MONITOREAR_EQUIPO_EN_RED, 6),
                     //8
-                    new ImageComboBoxItem("Ejecutar proceso", 8, 7),
+                    new ImageComboBoxItem("Ejecutar proceso", (int)Enumeradores.eTipoTarea.EJECUTAR_PROCESO, 7),
                     //9
-                    new ImageComboBoxItem("Solicitud de notificación", 9, 8),
+                    new ImageComboBoxItem("Solicitud de notificación", (int)Enumeradores.eTipoTarea.SOLICITUD_DE_NOTIFICACION, 8),
                     //10
-                    new ImageComboBoxItem("Solicitud de notificación por web service", 10, 9),
+                    new ImageComboBoxItem("Solicitud de notificación por web service", (int)Enumeradores.eTipoTarea.SOLICITUD_DE_NOTIFICACION_POR_WEB_SERVICE, 9),
                 };
             }
             catch (Exception ex)
