@@ -91,21 +91,21 @@ namespace ServerZeroCore.BusinessLayer
 						CLS_Bitacora_Info bitacoraInfo = new CLS_Bitacora_Info();
 						// Field i is read only when there are more than i+1 parts, which relies on
 						// the trailing '|'. A line without it loses StatusId.
-						if(infos.Length > 1) { bitacoraInfo.ScheduledTaskKey = infos[0].ToString(); }
-						if (infos.Length > 2) { bitacoraInfo.TaskKey = infos[1].ToString(); }
-						if (infos.Length > 3) { bitacoraInfo.TaskType = infos[2].ToString(); }
-						if (infos.Length > 4) { bitacoraInfo.Description = infos[3].ToString(); }
-						if (infos.Length > 5) { bitacoraInfo.Periodicity = infos[4].ToString(); }
+						if(infos.Length > 1) { bitacoraInfo.ScheduledTaskKey = infos[0]; }
+						if (infos.Length > 2) { bitacoraInfo.TaskKey = infos[1]; }
+						if (infos.Length > 3) { bitacoraInfo.TaskType = infos[2]; }
+						if (infos.Length > 4) { bitacoraInfo.Description = infos[3]; }
+						if (infos.Length > 5) { bitacoraInfo.Periodicity = infos[4]; }
 						// This parses with the current culture. The written format "yyyy-MM-dd
 						// HH:mm:ss" must stay readable by it, or the whole call throws.
-						if (infos.Length > 6) { bitacoraInfo.ExecutionDate = Convert.ToDateTime(infos[5].ToString()); }
-						if (infos.Length > 7) { bitacoraInfo.Status = infos[6].ToString(); }
-						if (infos.Length > 8) { bitacoraInfo.Success = Convert.ToBoolean(infos[7].ToString()); }
-						if (infos.Length > 9) { bitacoraInfo.ExecutingMode = infos[8].ToString(); }
-						if (infos.Length > 10) { bitacoraInfo.Message = infos[9].ToString(); }
-						if (infos.Length > 11) { bitacoraInfo.ExecutionKey = infos[10].ToString(); }
-						if (infos.Length > 12) { bitacoraInfo.AttemptNumber = Convert.ToInt32(infos[11].ToString()); }
-						if (infos.Length > 13) { bitacoraInfo.StatusId = Convert.ToInt32(infos[12].ToString()); }
+						if (infos.Length > 6) { bitacoraInfo.ExecutionDate = Convert.ToDateTime(infos[5]); }
+						if (infos.Length > 7) { bitacoraInfo.Status = infos[6]; }
+						if (infos.Length > 8) { bitacoraInfo.Success = Convert.ToBoolean(infos[7]); }
+						if (infos.Length > 9) { bitacoraInfo.ExecutingMode = infos[8]; }
+						if (infos.Length > 10) { bitacoraInfo.Message = infos[9]; }
+						if (infos.Length > 11) { bitacoraInfo.ExecutionKey = infos[10]; }
+						if (infos.Length > 12) { bitacoraInfo.AttemptNumber = Convert.ToInt32(infos[11]); }
+						if (infos.Length > 13) { bitacoraInfo.StatusId = Convert.ToInt32(infos[12]); }
 
 						listBitacoraInfo.Add(bitacoraInfo);
 					}
