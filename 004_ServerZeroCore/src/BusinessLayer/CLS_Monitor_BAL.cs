@@ -301,7 +301,7 @@ namespace ServerZeroCore.BusinessLayer
 						CLS_Task_Info TaskInfo = ConfigurationBal.GetEntityTask(row.TaskKey);
 						Console.WriteLine("EJECUTANDO TAREA (" + TaskInfo.TaskDescription + ")============================================================================================");
 						//ejecutar tarea
-						Task<CLS_Bitacora_Info> temp = Task<CLS_Bitacora_Info>.Factory.StartNew(() =>
+						Task<CLS_Bitacora_Info>.Factory.StartNew(() =>
 						{
 							return performTaskBAL.PerformTask(TaskInfo, ScheduledTaskInfo, ExecutionInfo, Enumeradores.eModoEjecucion.PROGRAMADO, null);
 						}, MonitoringTokenSource.Token, TaskCreationOptions.LongRunning, TaskScheduler.Default);
