@@ -50,11 +50,11 @@ namespace ServerZeroCore.BusinessLayer
                         // No crear nuevas instancias de la tarea si la última sigue en ejecución
                         td.Settings.MultipleInstances = TaskInstancesPolicy.IgnoreNew;
 
-                        EventTrigger dailyTrigger = new EventTrigger();
-                        dailyTrigger.Enabled = true;
+                        EventTrigger eventTrigger = new EventTrigger();
+                        eventTrigger.Enabled = true;
                         // The trigger fires on the event log entry written by VerifyTray; the log
                         // name, source and ID 1001 here must match what is written there.
-                        dailyTrigger.Subscription = string.Format(
+                        eventTrigger.Subscription = string.Format(
                             "<QueryList><Query Id=\"0\" Path=\"{0}\"><Select Path=\"{0}\">*[System[Provider[@Name='{1}'] and EventID={2}]]</Select></Query></QueryList>",
                             Properties.Resources.EventRegisterName,
                             Properties.Resources.EventSource,
@@ -63,7 +63,7 @@ namespace ServerZeroCore.BusinessLayer
                         // Triggers and actions are cleared before being added so that rebuilding
                         // an existing definition leaves exactly one of each.
                         td.Triggers.Clear();
-                        td.Triggers.Add(dailyTrigger);
+                        td.Triggers.Add(eventTrigger);
 
                         td.Actions.Clear();
                         // The working directory is the executable's folder, so relative paths
@@ -115,9 +115,9 @@ namespace ServerZeroCore.BusinessLayer
 
                             // Verifica que ejecute la apliación correcta
                             bool HasAction = false;
-                            foreach (Microsoft.Win32.TaskScheduler.Action task in Task.Definition.Actions)
+                            foreach (Microsoft.Win32.TaskScheduler.Action taskAction in Task.Definition.Actions)
                             {
-                                if (task.ActionType == TaskActionType.Execute && task is ExecAction action)
+                                if (taskAction.ActionType == TaskActionType.Execute && taskAction is ExecAction action)
                                 {
                                     // Verifica que el path sea correcto
                                     string Path = System.IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ServerZeroTray.exe");
@@ -158,9 +158,9 @@ namespace ServerZeroCore.BusinessLayer
                             Process[] proc = Global.Funciones.GetProcessesByName(ServerZeroTrayWinTask);
                             if (proc.Length > 0)
                             {
-                                foreach (Process task in proc)
+                                foreach (Process process in proc)
                                 {
-                                    task.Kill();
+                                    process.Kill();
                                 }
                             }
                         }
