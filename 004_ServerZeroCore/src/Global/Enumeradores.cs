@@ -193,11 +193,7 @@ namespace ServerZeroCore.Global
             /// </summary>
             SOLICITUD_DE_NOTIFICACION_POR_WEB_SERVICE,
             // Names used by the ServerZero window (same values)
-            Ninguna = NINGUNO, CriteriosCantidad = EJECUTAR_APLICACION, CriteriosFecha = LISTA_DE_TAREAS, Compuesta = LISTA_DE_TAREAS,
-            EliminarCriterios = ENVIAR_CORREO, EliminarReportes = ENVIAR_NOTIFICACION_PUSH, MasterPolitico = MONITOREAR_APLICACION,
-            MonitorearAplicacion = MONITOREAR_APLICACION, Monitoreo = MONITOREAR_APLICACION, MasterPoliticoCombinar = MONITOREAR_BASE_DE_DATOS,
-            ObtenerCriterios = MONITOREAR_EQUIPO_EN_RED, ReportesCarteraPolitica = EJECUTAR_PROCESO, ReportesGlobal = SOLICITUD_DE_NOTIFICACION,
-            ReportesPolitico = SOLICITUD_DE_NOTIFICACION_POR_WEB_SERVICE
+            Ninguna = NINGUNO, Compuesta = LISTA_DE_TAREAS, MonitorearAplicacion = MONITOREAR_APLICACION
         }
     }
 }
