@@ -22,8 +22,8 @@ namespace ServerZeroCore.EntityObjects
             public const string Periodicity = "Periodicity";
             public const string Frequency = "Frequency";
             public const string Ocurrences = "Ocurrences";
-            public const string Date = "StartTime";
-            public const string Time = "StartTime";
+            public const string Date = "Date";
+            public const string Time = "Time";
             public const string Retries = "Retries";
             public const string RetryTime = "RetryTime";
             public const string MonitorTime = "MonitorTime";
