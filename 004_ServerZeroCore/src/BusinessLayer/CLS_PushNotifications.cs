@@ -5,6 +5,7 @@ using System.Collections.Generic;
 using System.IO;
 using System.Net;
 using System.Text;
+using System.Web;
 
 namespace ServerZeroCore.BusinessLayer
 {
@@ -96,14 +97,14 @@ namespace ServerZeroCore.BusinessLayer
                 jsonTasks.AppendFormat("\"claveProgramacion\": \"{0}\",{1}", task.ScheduledTaskKey, Environment.NewLine);
                 jsonTasks.AppendFormat("\"tarea\": \"{0}\",{1}", task.TaskKey, Environment.NewLine);
                 jsonTasks.AppendFormat("\"nombre\": \"{0}\",{1}", task.TaskType, Environment.NewLine);
-                jsonTasks.AppendFormat("\"descripcion\": \"{0}\",{1}", EscapeJson(task.Description), Environment.NewLine);
+                jsonTasks.AppendFormat("\"descripcion\": \"{0}\",{1}", HttpUtility.JavaScriptStringEncode(task.Description), Environment.NewLine);
                 jsonTasks.AppendFormat("\"periodicidad\": \"{0}\",{1}", task.Periodicity, Environment.NewLine);
                 // ToString() uses the current culture, so the date format depends on the server's
                 // regional settings.
                 jsonTasks.AppendFormat("\"ultimaVerificacion\": \"{0}\",{1}", task.ExecutionDate.ToString(), Environment.NewLine);
                 jsonTasks.AppendFormat("\"estatus\": \"{0}\",{1}", task.Status, Environment.NewLine);
                 jsonTasks.AppendFormat("\"modoEjecucion\": \"{0}\",{1}", task.ExecutingMode, Environment.NewLine);
-                jsonTasks.AppendFormat("\"mensaje\": \"{0}\",{1}", EscapeJson(task.Message), Environment.NewLine);
+                jsonTasks.AppendFormat("\"mensaje\": \"{0}\",{1}", HttpUtility.JavaScriptStringEncode(task.Message), Environment.NewLine);
                 // bool.ToString() gives "True"/"False"; lowering it yields the JSON literals
                 // true/false.
                 jsonTasks.AppendFormat("\"tareaCorrecta\": {0} {1}", task.Success.ToString().ToLower(), Environment.NewLine);
@@ -112,8 +113,8 @@ namespace ServerZeroCore.BusinessLayer
 
             StringBuilder json = new StringBuilder();
             json.AppendLine("{");
-            json.AppendFormat("\"titulo\": \"{0}\",{1}", EscapeJson(DataInfo.Title), Environment.NewLine);
-            json.AppendFormat("\"descripcion\": \"{0}\",{1}", EscapeJson(DataInfo.Description), Environment.NewLine);
+            json.AppendFormat("\"titulo\": \"{0}\",{1}", HttpUtility.JavaScriptStringEncode(DataInfo.Title), Environment.NewLine);
+            json.AppendFormat("\"descripcion\": \"{0}\",{1}", HttpUtility.JavaScriptStringEncode(DataInfo.Description), Environment.NewLine);
             json.AppendFormat("\"fechaNotificacion\": \"{0}\",{1}", DataInfo.NotificationDate.ToString(), Environment.NewLine);
             json.AppendFormat("\"prioridad\": \"{0}\",{1}", DataInfo.Priority, Environment.NewLine);
             json.AppendFormat("\"procesos\": [{0}]{1}", jsonTasks.ToString(), Environment.NewLine);
@@ -161,22 +162,10 @@ namespace ServerZeroCore.BusinessLayer
             // language.
             StringBuilder contents = new StringBuilder();
             contents.AppendLine("{");
-            contents.AppendFormat("\"en\": \"{0}\", {1}", EscapeJson(message), Environment.NewLine);
-            contents.AppendFormat("\"es\": \"{0}\"{1}", EscapeJson(message), Environment.NewLine);
+            contents.AppendFormat("\"en\": \"{0}\", {1}", HttpUtility.JavaScriptStringEncode(message), Environment.NewLine);
+            contents.AppendFormat("\"es\": \"{0}\"{1}", HttpUtility.JavaScriptStringEncode(message), Environment.NewLine);
             contents.AppendLine("}");
             return contents.ToString();
-        }
-
-        private static string EscapeJson(object value)
-        {
-            StringBuilder escaped = new StringBuilder();
-            foreach (char c in Convert.ToString(value))
-            {
-                if (c == '"' || c == '\\') escaped.Append('\\').Append(c);
-                else if (c < ' ') escaped.AppendFormat("\\u{0:x4}", (int)c);
-                else escaped.Append(c);
-            }
-            return escaped.ToString();
         }
 
         /// <summary>
