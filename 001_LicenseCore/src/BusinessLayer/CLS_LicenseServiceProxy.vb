@@ -896,15 +896,9 @@ Namespace BusinessLayer
                     Dim sDatabasePassword As String = ProjectInfo.PasswordDatabase
                     Dim sDatabaseEstuder As String = ProjectInfo.EstuderDatabase
                     Dim sDatabaseEbook As String = ProjectInfo.EbookDatabase
-                    Dim iUseDatabase As Integer = 0
-                    Try
-                        iUseDatabase = GetProjectDatabaseUse(ProjectInfo.Id)
-                    Catch ex As Exception
-
-                    End Try
-                    ' A failed lookup above leaves iUseDatabase at 0, so the three databases are
-                    ' dropped in that case too. Any positive value keeps them, and only the
-                    ' project record is removed.
+                    Dim iUseDatabase As Integer = GetProjectDatabaseUse(ProjectInfo.Id)
+                    ' A failed lookup above stops the deletion before any database is dropped.
+                    ' Any positive value keeps them, and only the project record is removed.
                     If iUseDatabase <= 0 Then
                         ' Each drop has its own Try. A missing database or an unreachable server
                         ' on one of the three does not stop the other drops or the record deletion
