@@ -188,8 +188,19 @@ namespace System.DirectoryServices.AccountManagement
         public PrincipalSearcher(Principal queryFilter) { _filter = queryFilter; }
 
         /// <summary>An empty filter matches every account of the context's domain.</summary>
-        public IEnumerable<Principal> FindAll() =>
-            _filter.Context.Domain.Accounts.Select(a => new UserPrincipal(_filter.Context) { Account = a }).ToList();
+        public PrincipalSearchResult<Principal> FindAll() =>
+            new PrincipalSearchResult<Principal>(_filter.Context.Domain.Accounts.Select(a => (Principal)new UserPrincipal(_filter.Context) { Account = a }).ToList());
+
+        public void Dispose() { }
+    }
+
+    public class PrincipalSearchResult<T> : IEnumerable<T>, IDisposable
+    {
+        private readonly List<T> _items;
+        internal PrincipalSearchResult(List<T> items) { _items = items; }
+
+        public IEnumerator<T> GetEnumerator() => _items.GetEnumerator();
+        System.Collections.IEnumerator System.Collections.IEnumerable.GetEnumerator() => _items.GetEnumerator();
 
         public void Dispose() { }
     }

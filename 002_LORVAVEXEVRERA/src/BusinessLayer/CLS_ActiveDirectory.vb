@@ -132,9 +132,13 @@ Public Class CLS_ActiveDirectory
     Private Shared Function GetAllUsersInfo(ByVal Context As PrincipalContext) As List(Of CLS_ADUser_Info)
         Using Search As New PrincipalSearcher(New UserPrincipal(Context))
             Dim oColADUsersInfo As New List(Of CLS_ADUser_Info)
-            For Each user As UserPrincipal In Search.FindAll()
-                oColADUsersInfo.Add(GetUserInfo(user))
-            Next
+            Using Results As PrincipalSearchResult(Of Principal) = Search.FindAll()
+                For Each user As UserPrincipal In Results
+                    Using user
+                        oColADUsersInfo.Add(GetUserInfo(user))
+                    End Using
+                Next
+            End Using
             Return oColADUsersInfo
         End Using
     End Function
