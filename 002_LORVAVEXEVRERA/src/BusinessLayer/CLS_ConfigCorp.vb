@@ -755,11 +755,16 @@ Public Class CLS_ConfigCorp
     End Function
 
     ''' <summary>
-    ''' Example: "srv", "sa", "x", "main" gives "server=srv;uid=sa;pwd=x;database=main". The values
-    ''' go in as they are, with no quoting.
+    ''' Example: "srv", "sa", "x", "main" gives "Data Source=srv;User ID=sa;Password=x;Initial Catalog=main". The values
+    ''' are quoted by SqlConnectionStringBuilder where needed.
     ''' </summary>
     Private Shared Function GetConnectionString(ByVal Server As String, ByVal UserName As String, ByVal Password As String, ByVal DataBase As String)
-        Return String.Format("server={0};uid={1};pwd={2};database={3}", Server, UserName, Password, DataBase)
+        Dim builder As New SqlConnectionStringBuilder()
+        builder.DataSource = Server
+        builder.UserID = UserName
+        builder.Password = Password
+        builder.InitialCatalog = DataBase
+        Return builder.ConnectionString
     End Function
 
     Private Shared Function GetConnectionStringWinAuth(ByVal Server As String, ByVal DataBase As String)
