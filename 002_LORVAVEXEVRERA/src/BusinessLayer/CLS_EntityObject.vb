@@ -55,7 +55,7 @@ Public Class CLS_EntityObject
 
                 Dim FieldName As String = FindFieldMapped(Propiedad.Name)
                 If FieldName Is Nothing Then FieldName = Propiedad.Name
-                If Row IsNot Nothing AndAlso Row.Table.Columns.Contains(FieldName) Then
+                If Row IsNot Nothing AndAlso Propiedad.CanWrite AndAlso Row.Table.Columns.Contains(FieldName) Then
                     Dim tipo As Type = Propiedad.PropertyType
                     Select Case Propiedad.PropertyType
                         Case GetType(System.Drawing.Color)
@@ -69,6 +69,7 @@ Public Class CLS_EntityObject
                             Case GetType(String)
                                 valor = String.Empty
                             Case Else
+                                Continue For
                         End Select
                     End If
                     Dim colValue = CTypeDynamic(valor, tipo)
@@ -250,8 +251,9 @@ Public Class CLS_EntityObject
                     If m_TableName Is Nothing OrElse String.IsNullOrEmpty(m_TableName) Then m_TableName = EntityObject.GetType().Name
                     If TempDataSet IsNot Nothing Then
                         If TempDataSet.Tables.Count > 0 AndAlso TempDataSet.Tables.Contains(m_TableName) AndAlso TempDataSet.Tables(m_TableName).Rows.Count > 0 Then
-                            m_EntityObject.FillEntityObject(EntityObject, TempDataSet.Tables(0).Rows(0))
+                            m_EntityObject.FillEntityObject(EntityObject, TempDataSet.Tables(m_TableName).Rows(0))
                         Else
+                            If TempDataSet.Tables.Contains(m_TableName) Then TempDataSet.Tables.Remove(m_TableName)
                             Save(EntityObject, TempDataSet)
                         End If
                     Else
