@@ -602,6 +602,7 @@ Namespace BusinessLayer
         End Sub
 
         Public Shared Function GetCSVFile69New(ByVal CSVFilePath As String, ByVal ds As DataSet, ByVal Catalogo As String, ByVal A69 As String) As DataTable
+            Dim sr As System.IO.StreamReader = Nothing
 
             Try
                 Dim reToDT As New DataTable
@@ -626,9 +627,11 @@ Namespace BusinessLayer
                             filasIniDatos = Convert.ToInt32(drConfig(0)("FilaInicialExcel"))
                         End If
                         ' Eliminar informacion que no corresponde al catalogo
+                        Dim drFieldsCat() As DataRow = ds.Tables("Fields").Select(String.Format("Catalogo_Id={0}", drCatalogo(0)("Catalogo_Id")))
+                        Dim fieldsIdCat As String = If(drFieldsCat.Length > 0, drFieldsCat(0)("Fields_Id").ToString, Nothing)
                         For iRow As Integer = tbLayout.Rows.Count - 1 To 0 Step -1
                             Dim dr As DataRow = tbLayout.Rows(iRow)
-                            If dr("Fields_Id").ToString <> drCatalogo(0)("Catalogo_Id") Or dr("PosicionSAT").ToString = "0" Then
+                            If dr("Fields_Id").ToString <> fieldsIdCat Or dr("PosicionSAT").ToString = "0" Then
                                 dr.Delete()
                             End If
                         Next
@@ -673,10 +676,10 @@ Namespace BusinessLayer
                         End If
                     End If
                 End If
-                Dim sr As New System.IO.StreamReader(CSVFilePath, System.Text.Encoding.Default)
+                sr = New System.IO.StreamReader(CSVFilePath, System.Text.Encoding.Default)
                 ' Every bare LF match is removed from the text, so only CRLF still ends a record
                 ' when the file is read back.
-                Dim contenido = System.Text.RegularExpressions.Regex.Replace(sr.ReadToEnd(), "[^\r]\n", "")
+                Dim contenido = System.Text.RegularExpressions.Regex.Replace(sr.ReadToEnd(), "(?<!\r)\n", "")
                 sr.Close()
                 sr.Dispose()
                 ' The cleaned text overwrites the input file itself. Both the read and the write
@@ -737,16 +740,18 @@ Namespace BusinessLayer
                 Console.WriteLine(TmpError)
                 Throw New Exception(TmpError)
             Finally
+                If sr IsNot Nothing Then sr.Dispose()
 
             End Try
         End Function
 
         Public Shared Function GetCSVFile69NewLocal(ByVal CSVFilePath As String) As DataTable
+            Dim sr As System.IO.StreamReader = Nothing
 
             Try
                 Dim reToDT As New DataTable
                 Dim tituloColum() As String
-                Dim sr As New System.IO.StreamReader(CSVFilePath, System.Text.Encoding.Default)
+                sr = New System.IO.StreamReader(CSVFilePath, System.Text.Encoding.Default)
                 tituloColum = sr.ReadLine.Split("|"c)
 
                 For Each tituloColumna As String In tituloColum
@@ -776,6 +781,7 @@ Namespace BusinessLayer
                 Console.WriteLine(TmpError)
                 Throw New Exception(TmpError)
             Finally
+                If sr IsNot Nothing Then sr.Dispose()
 
             End Try
         End Function
