@@ -36,13 +36,13 @@ Public Class CLS_ExecutableArguments
         ' or piece matches.
         If (Not CommandLine Is Nothing AndAlso CommandLine.Count > 0) Then
             For Each argument As String In CommandLine
-                If (argument.Trim()(0) = "?") Then
-                    Dim Arguments As String() = argument.Substring(1).Split("&")
+                If (argument.Trim().StartsWith("?", StringComparison.Ordinal)) Then
+                    Dim Arguments As String() = argument.TrimStart().Substring(1).Split("&")
                     If (Not Arguments Is Nothing AndAlso Arguments.Count > 0) Then
                         For Each individualargument As String In Arguments
-                            ' A piece matches when it contains the name anywhere and has an "=".
+                            ' A piece matches when the text before its first "=" is the name.
                             ' The first match wins.
-                            If (InStr(individualargument, DesiredArgument) > 0 AndAlso InStr(individualargument, "=") > 0) Then
+                            If (InStr(individualargument, "=") > 0 AndAlso individualargument.Substring(0, InStr(individualargument, "=") - 1) = DesiredArgument) Then
                                 Dim IndexStart = InStr(individualargument, "=")
                                 ' InStr is 1-based, so Substring(IndexStart) starts just after the
                                 ' first "=". For example, "URLDOC=a=b" gives "a=b".
