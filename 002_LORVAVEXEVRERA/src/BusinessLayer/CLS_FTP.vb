@@ -54,6 +54,7 @@ Public Class CLS_FTP
             request.Method = WebRequestMethods.Ftp.GetDateTimestamp
             request.UsePassive = False
             Dim response As FtpWebResponse = CType(request.GetResponse(), FtpWebResponse)
+            response.Close()
             Return True
         Catch ex As Exception
             Return False
@@ -167,9 +168,13 @@ Public Class CLS_FTP
 
             Dim MyFileInfo = New IO.FileInfo(CompleteLocalPath)
             Dim fileExt As String
-            ' A FileName without "." makes IndexOf return -1, and Substring then throws.
-            fileExt = FileName.Substring(FileName.IndexOf("."))
-            FileName = FileName.Remove(FileName.IndexOf("."))
+            ' A FileName without "." has an empty extension.
+            If FileName.IndexOf(".") >= 0 Then
+                fileExt = FileName.Substring(FileName.IndexOf("."))
+                FileName = FileName.Remove(FileName.IndexOf("."))
+            Else
+                fileExt = ""
+            End If
             'Verificar la existencia del archivo y en su existencia cambiar el nombre del nuevo a cargar para registrarlo con nombre único
             If FileExist(FTPPath & FileName & fileExt, UName, PWD) Then
                 Dim FileC As Integer = 1
@@ -191,12 +196,12 @@ Public Class CLS_FTP
             req.UseBinary = True
             ' The declared length is the local file size in bytes.
             req.ContentLength = MyFileInfo.Length
-            Dim stream As FileStream = MyFileInfo.OpenRead
+            Using stream As FileStream = MyFileInfo.OpenRead
             Dim BufferLength As Integer
             BufferLength = 2048
             ' New Byte(2048) allocates 2049 bytes. Reads use only the first 2048.
             Dim bytes As Byte() = New Byte(BufferLength) {}
-            Dim ftpstream As System.IO.Stream = req.GetRequestStream
+            Using ftpstream As System.IO.Stream = req.GetRequestStream
             Dim contentlen As Integer
             ' Read returns 0 at end of file, which ends the loop. An empty file sends no data.
             contentlen = stream.Read(bytes, 0, BufferLength)
@@ -209,6 +214,8 @@ Public Class CLS_FTP
             stream.Close()
             ftpstream.Close()
             Result = FileName & fileExt
+            End Using
+            End Using
         Catch ex As Exception
             Dim Message As String = "CLS_FTP.UploadFileUsingFTP: " & ex.Message
             Console.WriteLine(Message)
@@ -241,11 +248,11 @@ Public Class CLS_FTP
             req.Method = WebRequestMethods.Ftp.UploadFile
             req.UseBinary = True
             req.ContentLength = MyFileInfo.Length
-            Dim stream As FileStream = MyFileInfo.OpenRead
+            Using stream As FileStream = MyFileInfo.OpenRead
             Dim BufferLength As Integer
             BufferLength = 2048
             Dim bytes As Byte() = New Byte(BufferLength) {}
-            Dim ftpstream As System.IO.Stream = req.GetRequestStream
+            Using ftpstream As System.IO.Stream = req.GetRequestStream
             Dim contentlen As Integer
             contentlen = stream.Read(bytes, 0, BufferLength)
 
@@ -257,6 +264,8 @@ Public Class CLS_FTP
             stream.Close()
             ftpstream.Close()
             Result = MyFileInfo.Name
+            End Using
+            End Using
         Catch ex As Exception
             Dim Message As String = "CLS_FTP.UploadFileUsingFTP: " & ex.Message
             Console.WriteLine(Message)
@@ -314,9 +323,9 @@ Public Class CLS_FTP
             req.Method = WebRequestMethods.Ftp.DownloadFile
             req.KeepAlive = False 'Y esta línea es necesaria para que en el servicio la primera carga no de un error de límite excedido
             req.UseBinary = True
-            Dim response As FtpWebResponse = CType(req.GetResponse, FtpWebResponse)
-            Dim stream = response.GetResponseStream
-            Dim f1 As New FileStream(CompleteLocalPath, IO.FileMode.Create)
+            Using response As FtpWebResponse = CType(req.GetResponse, FtpWebResponse)
+            Using stream = response.GetResponseStream
+            Using f1 As New FileStream(CompleteLocalPath, IO.FileMode.Create)
             Dim buffer(2047) As Byte
             Dim bytesRead As Integer = 1
             While bytesRead <> 0
@@ -330,6 +339,9 @@ Public Class CLS_FTP
             stream.Close()
             response.Close()
             req = Nothing
+            End Using
+            End Using
+            End Using
 
         Catch ex As Exception
             Dim Message As String = "CLS_FTP.DownLoadFile: " & ex.Message
