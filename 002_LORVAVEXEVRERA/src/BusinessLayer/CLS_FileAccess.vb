@@ -18,8 +18,10 @@ Public Class CLS_FileAccess
                     If Not FileFullName Is Nothing AndAlso Not FileFullName.Trim = "" AndAlso Not Data Is Nothing AndAlso Data.Length > 0 Then
                         ' FileMode.Create replaces the contents of an existing file.
                         MyFIle = New System.IO.FileStream(FileFullName, System.IO.FileMode.Create, System.IO.FileAccess.Write)
-                        MyFIle.Write(Data, 0, Data.Length)
-                        MyFIle.Close()
+                        Using MyFIle
+                            MyFIle.Write(Data, 0, Data.Length)
+                            MyFIle.Close()
+                        End Using
                         Return True
                     Else
                         Throw New Exception("WriteFile: No recibí los parámetros para grabar el archivo.")
@@ -47,7 +49,12 @@ Public Class CLS_FileAccess
     Public Shared Function GetStreamAsByteArray(stream As System.IO.Stream) As Byte()
         Dim Size As Integer = Convert.ToInt32(stream.Length)
         Dim Bytes As Byte() = New Byte(Size - 1) {}
-        stream.Read(Bytes, 0, Size)
+        Dim Offset As Integer = 0
+        Do While Offset < Size
+            Dim Count As Integer = stream.Read(Bytes, Offset, Size - Offset)
+            If Count = 0 Then Exit Do
+            Offset += Count
+        Loop
         stream.Close()
 
         Return Bytes
