@@ -45,9 +45,13 @@ Public Class CLS_Image
     End Function
 
     Public Shared Function ShrinkImage(SourceImage As Bitmap, TargetImageFileFullPath As String, DesiredWidth As Integer, DesiredHeight As Integer) As Boolean
+        Dim myBitmap As Bitmap = Nothing
+        Dim ImageMyOne As Bitmap = Nothing
+        Dim Graph As Graphics = Nothing
+        Dim MyEncoderParameters As Imaging.EncoderParameters = Nothing
         Try
             ' Copies the picture into a new bitmap so SourceImage can be disposed right away.
-            Dim myBitmap As Bitmap = New Bitmap(SourceImage.Width, SourceImage.Height)
+            myBitmap = New Bitmap(SourceImage.Width, SourceImage.Height)
             Dim grph As Graphics = Graphics.FromImage(myBitmap)
             grph.DrawImage(SourceImage, 0, 0, myBitmap.Width, myBitmap.Height)
             grph.Dispose()
@@ -86,12 +90,12 @@ Public Class CLS_Image
             End If
 
             ' CType to Integer rounds to the nearest value, with halves going to even.
-            Dim ImageMyOne As New Bitmap(CType(myBitmap.Width * Heightproportion, Integer), CType(myBitmap.Height * Heightproportion, Integer))
+            ImageMyOne = New Bitmap(CType(myBitmap.Width * Heightproportion, Integer), CType(myBitmap.Height * Heightproportion, Integer))
 
-            Dim Graph As Graphics = Graphics.FromImage(ImageMyOne)
+            Graph = Graphics.FromImage(ImageMyOne)
             Graph.DrawImage(myBitmap, 0, 0, ImageMyOne.Width, ImageMyOne.Height)
 
-            Dim MyEncoderParameters As New Imaging.EncoderParameters(1)
+            MyEncoderParameters = New Imaging.EncoderParameters(1)
             ' JPEG quality 80 on the 0–100 scale.
             MyEncoderParameters.Param(0) = New Imaging.EncoderParameter(System.Drawing.Imaging.Encoder.Quality, 80)
 
@@ -122,6 +126,11 @@ Public Class CLS_Image
             Dim Message As String = String.Format("CLS_Image.ShrinkImage: {0}", ex.Message)
             Console.WriteLine(Message)
             Throw New Exception(Message)
+        Finally
+            If Not Graph Is Nothing Then Graph.Dispose()
+            If Not ImageMyOne Is Nothing Then ImageMyOne.Dispose()
+            If Not MyEncoderParameters Is Nothing Then MyEncoderParameters.Dispose()
+            If Not myBitmap Is Nothing Then myBitmap.Dispose()
         End Try
     End Function
 
