@@ -65,7 +65,7 @@ Public Class CLS_Numeric
                 Case 1000000 : Resultado = "UN MILLON"
                 Case Is < 2000000 : Resultado = "UN MILLON " & Num2Text(value Mod 1000000)
                 Case Is < 1000000000000
-                    Resultado = Num2Text(CLng(Int(value / 1000000))) & " MILLONES "
+                    Resultado = Num2Text(CLng(Int(value / 1000000))) & " MILLONES"
                     If (value - Int(value / 1000000) * 1000000) <> 0 Then Resultado = Resultado & " " & Num2Text(CLng(value - Int(value / 1000000) * 1000000))
                 ' BILLON here is 10^12, a million millions.
                 Case 1000000000000
