@@ -90,9 +90,9 @@ Namespace BusinessLayer
         Public Shared Function FileNameIsValid(FileName As String) As Boolean
             Try
                 If Not String.IsNullOrEmpty(FileName) Then
-                    ' Accepts one uppercase letter, optionally followed by one letter, digit or
-                    ' underscore: "A" and "Ab" pass, "Abc" fails. Empty input returns True.
-                    Dim Pattern As String = "^[A-Z]{1}[a-zA-Z0-9_]?$"
+                    ' Accepts one uppercase letter, followed by any number of letters, digits or
+                    ' underscores: "A", "Ab" and "Abc" pass. Empty input returns True.
+                    Dim Pattern As String = "^[A-Z]{1}[a-zA-Z0-9_]*$"
                     Dim m As Match = Regex.Match(FileName.Trim(), Pattern)
                     If Not m.Success Then
                         Return False
@@ -113,7 +113,7 @@ Namespace BusinessLayer
         ''' <remarks>
         '''     000-000-000 22-Abril-2016 Creacion de la Clase
         ''' </remarks>
-        Public Shared Function CleanDiacritics(Value As String, Optional Regex As String = "[&^_@|a-zA-Z0-9 ,./-]") As String
+        Public Shared Function CleanDiacritics(Value As String, Optional Regex As String = "[^&^_@|a-zA-Z0-9 ,./-]") As String
             Try
                 ' Null or empty Value is returned unchanged.
                 If Not String.IsNullOrEmpty(Value) Then
