@@ -24,7 +24,11 @@ Public Class CLS_ServerZeroClient
         ERROR_DE_CONEXION = 4
     End Enum
     Public ReadOnly Property ClientInfo As Client_Info
-    Public ReadOnly Property Connecting As Boolean = client.Connecting
+    Public ReadOnly Property Connecting As Boolean
+        Get
+            Return client.Connecting
+        End Get
+    End Property
     Public Sub New(ClientInfo As Client_Info)
         ' The null test must come first because each later test reads a member of ClientInfo. The
         ' outer condition only decides whether one of the inner exceptions is thrown.
