@@ -146,6 +146,9 @@ Namespace BusinessLayer
                     ' waiting.
                     Do
                         bytes = stream.Read(data, 0, data.Length)
+                        If bytes = 0 Then
+                            Exit Do
+                        End If
 
                         responseData = Encoding.ASCII.GetString(data, 0, bytes)
                         Final += responseData
