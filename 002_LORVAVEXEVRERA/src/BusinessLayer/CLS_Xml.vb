@@ -51,6 +51,7 @@ Namespace BusinessLayer
                 ' declaration.
                 xDoc.LoadXml(XMLString.Trim())
                 xDoc.Save(FullFileName)
+                Return True
             Catch ex As Exception
                 Dim Message As String = $"CLS_Xml.WriteXMLString: {ex.Message}"
                 Console.WriteLine(Message)
