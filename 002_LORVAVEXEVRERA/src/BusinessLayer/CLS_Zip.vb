@@ -51,13 +51,15 @@ Namespace BusinessLayer
 
         ''' <summary>
         ''' Only the first entry is extracted, and an empty archive writes nothing but still returns
-        ''' the path. DotNetZip treats the Extract argument as a base directory and writes the entry
-        ''' beneath it under its own name.
+        ''' the path. The entry is written to TargetXMLFile itself, whatever its name in the archive.
         ''' </summary>
         Shared Function DecompressFile(SourceZipFile As String, TargetXMLFile As String) As String
             Using zip = ZipFile.Read(SourceZipFile)
                 For Each e As ZipEntry In zip
-                    e.Extract(TargetXMLFile, ExtractExistingFileAction.OverwriteSilently)
+                    Directory.CreateDirectory(Path.GetDirectoryName(Path.GetFullPath(TargetXMLFile)))
+                    Using fs = File.Create(TargetXMLFile)
+                        e.Extract(fs)
+                    End Using
                     Exit For ' Only one file is expected in the archive
                 Next
             End Using
