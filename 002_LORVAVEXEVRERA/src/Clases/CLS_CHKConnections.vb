@@ -37,6 +37,9 @@ Namespace Clases
                 Me.TransactionEstuder = Me.ConnectionEstuder.BeginTransaction(IsolationLevel.ReadCommitted)
                 Me.TransactionPassword = Me.ConnectionPassword.BeginTransaction(IsolationLevel.ReadCommitted)
             Catch ex As Exception
+                Me.ConnectionEbook?.Dispose()
+                Me.ConnectionEstuder?.Dispose()
+                Me.ConnectionPassword?.Dispose()
                 Throw New Exception($"StartConnectionsAndTransactions: {ex.Message}")
             End Try
         End Sub
@@ -68,21 +71,23 @@ Namespace Clases
 
         Public Sub CloseWithRollBack()
             Try
-                ' If one rollback throws, the later rollbacks and closes are skipped.
-                Me.TransactionEbook.Rollback()
-                Me.TransactionEstuder.Rollback()
-                Me.TransactionPassword.Rollback()
+                ' If one rollback throws, the later rollbacks are skipped, but every connection is still closed.
+                Try
+                    Me.TransactionEbook?.Rollback()
+                    Me.TransactionEstuder?.Rollback()
+                    Me.TransactionPassword?.Rollback()
+                Finally
+                    Me.ConnectionEbook?.Close()
+                    Me.ConnectionEbook?.Dispose()
 
-                Me.ConnectionEbook.Close()
-                Me.ConnectionEbook.Dispose()
+                    Me.ConnectionEstuder?.Close()
+                    Me.ConnectionEstuder?.Dispose()
 
-                Me.ConnectionEstuder.Close()
-                Me.ConnectionEstuder.Dispose()
+                    Me.ConnectionPassword?.Close()
+                    Me.ConnectionPassword?.Dispose()
 
-                Me.ConnectionPassword.Close()
-                Me.ConnectionPassword.Dispose()
-
-                SqlHelper.CHKConnections = Nothing
+                    SqlHelper.CHKConnections = Nothing
+                End Try
             Catch ex As Exception
                 Throw New Exception($"CloseWithRollBack: {ex.Message}")
             End Try
