@@ -18,7 +18,7 @@ Public Class CLS_ELEMENTO
   Protected m_VIERNES As Boolean
   Protected m_SABADO As Boolean
   Protected m_DOMINGO As Boolean
-  Protected m_DIAS As String
+  Protected m_DIAS As String = New String(" "c, 7)
   Protected m_existe As Boolean
   Protected m_UseEmail As Integer
   Protected m_CreateDate As DateTime
@@ -115,8 +115,8 @@ Public Class CLS_ELEMENTO
     End Get
     Set(value As Boolean)
       ' Each day setter rewrites only its own position. The marker lands in the right place only
-      ' when m_DIAS already holds the characters before it. Starting from an unset string, setting
-      ' Martes first puts its mark in position 1.
+      ' when m_DIAS already holds the characters before it. m_DIAS starts as seven spaces, so
+      ' every day has its position from the start.
       m_DIAS = IIf(value, "*", " ") + Mid(m_DIAS, 2)
       m_LUNES = value
     End Set
