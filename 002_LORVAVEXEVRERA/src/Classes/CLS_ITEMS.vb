@@ -167,9 +167,9 @@ Namespace Classes
 
         ''' <summary>
         ''' Deletes an item and everything below it. Children are removed recursively before the
-        ''' item's own row, so no row is left pointing at a deleted parent. Each call catches its
-        ''' own errors, so a failing child shows a message and the loop goes on. The parent row is
-        ''' still deleted after that.
+        ''' item's own row, so no row is left pointing at a deleted parent. An error in any call is
+        ''' passed up to the caller, so a failing child stops the deletion and the parent row is
+        ''' kept.
         ''' </summary>
         Private Sub Borrado_(id As Integer)
             Try
@@ -183,18 +183,17 @@ Namespace Classes
                         For Each r As DataRow In t.Rows
                             Borrado_(CInt(r("ID")))
                         Next
-                    Else
-                        ' Attached files in dbDBFILE01 are removed here only for items that have
-                        ' no children. Items with children skip this branch.
-                        sql = "DELETE FROM dbDBFILE01 WHERE IDPADRE01=" & id.ToString & ";"
-                        Dim noRecords As Integer = SqlHelper.ExecuteNonQuery(sql, CONFIG.CONN_STRING_SIST)
                     End If
+                    ' Attached files in dbDBFILE01 are removed for every item, with or without
+                    ' children.
+                    sql = "DELETE FROM dbDBFILE01 WHERE IDPADRE01=" & id.ToString & ";"
+                    Dim noRecords As Integer = SqlHelper.ExecuteNonQuery(sql, CONFIG.CONN_STRING_SIST)
                     sql = "DELETE FROM dbNIVMEN00 WHERE ID=" & id.ToString & ";"
                     Dim noRecords2 As Integer = SqlHelper.ExecuteNonQuery(sql, CONFIG.CONN_STRING_SIST)
                 End If
 
             Catch ex As Exception
-                MessageBox.Show("Borrado_: " & ex.Message)
+                Throw
             End Try
         End Sub
 
