@@ -95,7 +95,7 @@ Public Class CLS_PERMISOS_COLLECTION
             Next
             Return nIndex
         Catch ex As Exception
-
+            Return -1
         End Try
     End Function
 
