@@ -312,7 +312,7 @@ Public Class CLS_USUARIO
                     "INSERT INTO dbRel_GROUP_USER (GROUP_ID,USER_ID,STATUS,CREATE_DATE,CREATE_USER) VALUES "
                 Dim FieldsValues = String.Empty
 
-                If GroupsIds IsNot Nothing Then
+                If GroupsIds IsNot Nothing AndAlso GroupsIds.Count > 0 Then
                     GroupsIds.ForEach(Sub(Id) FieldsValues &= "(" & Id & "," & UserId & ",0,getDate(),'" & gUsuario.ID & "'),")
                     UPDATE_Q &= FieldsValues.TrimEnd(","c)
                 Else
@@ -887,7 +887,8 @@ Public Class CLS_USUARIO
             Else
                 rtnValue = GetUsuarioByLoginDbMinetra(cLOGIN)
             End If
-        Catch
+        Catch ex As Exception
+            Throw New Exception(String.Format("GetUsuaurioByLogin_: {0}", ex.Message))
         End Try
 
         Return rtnValue
@@ -900,6 +901,7 @@ Public Class CLS_USUARIO
 
             rtnValue = GetUsuario_(Q)
         Catch ex As Exception
+            Throw New Exception(String.Format("GetUsuarioByLoginDbPass: {0}", ex.Message))
         Finally
         End Try
 
@@ -1312,6 +1314,7 @@ Public Class CLS_USUARIO
 
 
         Catch ex As Exception
+            Throw New Exception(String.Format("GetUsuario_: {0}", ex.Message))
         Finally
         End Try
 
@@ -2379,7 +2382,7 @@ Public Class CLS_USUARIO
 
         Try
             Dim GUSUARIOS_Q As String = "SELECT a.*,b.GROUP_ID,c.CVEPUESS,d.GROUP_NAME, c.NIVEL as NIVEL2, c.DIAINI as DIAINI2, c.DIAFIN as DIAFIN2, c.HORAINI as HORAINI2, c.HORAFIN as HORAFIN2, c.DIAS as DIAS2, d.NIVEL as NIVEL3, d.DIAINI as DIAINI3, d.DIAFIN as DIAFIN3, d.HORAINI as HORAINI3, d.HORAFIN as HORAFIN3, d.DIAS as DIAS3 " & _
-             "FROM dbTABPASS a FULL OUTER JOIN dbREL_GROUP_USER b ON a.id=b.user_id INNER JOIN dbTABPUESS c ON a.puesto=c.id INNER JOIN dbGROUPS d ON b.GROUP_ID=d.id ;"
+             "FROM dbTABPASS a FULL OUTER JOIN dbREL_GROUP_USER b ON a.id=b.user_id INNER JOIN dbTABPUESS c ON a.puesto=c.id LEFT OUTER JOIN dbGROUPS d ON b.GROUP_ID=d.id ;"
 
             Dim DT_RESULT As DataTable = SqlHelper.ExecuteDatatable(GUSUARIOS_Q, ConnectionString)
 
