@@ -280,7 +280,7 @@ Public Class CLS_MENSAJE
             Dim iRes As String
 
             strQry = "UPDATE dbMENSAJES SET MCVEDES77=" & nCVEDES.ToString & ",MNOMORI77='" & SqlText(cNOMORI) & "',MHRACAP77='" & SqlText(cHRACAP) & "',MFHAINI77='" & Format(dFHAINI, "MM/dd/yyyy HH:mm:ss") & "'," &
-                     "MFHAFIN77='" & Format(dFHAINI, "MM/dd/yyyy HH:mm:ss") & "',MLINEA177='" & SqlText(cLINEA1) & "',MLINEA277='" & SqlText(cLINEA2) & "',MLINEA377='" & SqlText(cLINEA3) & "' WHERE ID=" & nID.ToString & ";"
+                     "MFHAFIN77='" & Format(dFHAFIN, "MM/dd/yyyy HH:mm:ss") & "',MLINEA177='" & SqlText(cLINEA1) & "',MLINEA277='" & SqlText(cLINEA2) & "',MLINEA377='" & SqlText(cLINEA3) & "' WHERE ID=" & nID.ToString & ";"
 
 
             iRes = DataAccess.SqlHelper.ExecuteNonQuery(strQry, CONFIG.CONN_STRING_PASS)
