@@ -115,6 +115,11 @@ Public Class CTRL_BANDERAS
 
             ' Tag holds the recipient's user ID. It is set by the F4 or double-click lookup, by
             ' the LostFocus match, or by ShowAviso_.
+            If String.IsNullOrEmpty(CStr(txtIniciales.Tag)) OrElse CInt(txtIniciales.Tag) = 0 Then
+                MessageBox.Show("Usuario no registrado", "Presione el botón para continuar", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                txtIniciales.Focus()
+                Exit Sub
+            End If
             mAVISO.Destino = CInt(txtIniciales.Tag)
             mAVISO.NombreOrigen = txtNombre.Text
             mAVISO.Origen = mUSER.ID
@@ -214,7 +219,8 @@ Public Class CTRL_BANDERAS
 
     ''' <summary>
     ''' Turns the meeting time into the time the warning fires, using the lead chosen in cmbAviso.
-    ''' For indexes 0 to 3 only the time of day moves and the date is left alone: 09:10 with "30
+    ''' For indexes 0 to 3 the time of day moves, and both dates move back one day only when the
+    ''' lead crosses midnight: 09:10 with "30
     ''' minutos" gives "08:40:00". For index 4 the time is kept and both dates are moved back one
     ''' day, with their time part cleared. Index 5 (the blank item) and -1 match no Case, so valor
     ''' keeps its zero default and the time comes back unchanged.
@@ -238,6 +244,11 @@ Public Class CTRL_BANDERAS
         End Select
 
         valor = time.TimeOfDay.Subtract(valor)
+        If valor.Ticks < 0 Then
+            valor = valor.Add(New System.TimeSpan(1, 0, 0, 0))
+            mAVISO.FechaInicio = mAVISO.FechaInicio.AddDays(-1)
+            mAVISO.FechaFin = mAVISO.FechaFin.AddDays(-1)
+        End If
         Return Format(valor.Hours, "0#") & ":" & Format(valor.Minutes, "0#") & ":" & _
             Format(valor.Seconds, "0#")
     End Function
@@ -245,9 +256,10 @@ Public Class CTRL_BANDERAS
     Private Sub ShowAviso_()
         ' Replaces mAVISO with the stored record. If nothing is found, the fields keep their
         ' current values.
-        mAVISO = CLS_MENSAJE.GetBanderasById_(_ID)
+        Dim encontrado As CLS_MENSAJE = CLS_MENSAJE.GetBanderasById_(_ID)
 
-        If Not mAVISO Is Nothing Then
+        If Not encontrado Is Nothing Then
+            mAVISO = encontrado
 
             txtIniciales.Text = mAVISO.ClaveDestino
             txtIniciales.Tag = mAVISO.Destino
