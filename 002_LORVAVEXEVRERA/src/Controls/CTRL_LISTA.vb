@@ -117,7 +117,7 @@ Public Class CTRL_LISTA
         dgBanderas.CurrentCell = cCELL
         dgBanderas.Select(cCELL.RowNumber)
         dt = CType(dgBanderas.DataSource, DataTable)
-        dgBanderas.RowSelected = dt.Rows(dgBanderas.CurrentRowIndex)
+        dgBanderas.RowSelected = dt.DefaultView(dgBanderas.CurrentRowIndex).Row
         dgBanderas.Focus()
     End Sub
 
