@@ -13,7 +13,8 @@ Public Class CTRL_LISTVIEW_DETAILS
         End Get
         Set(ByVal values As DataTable)
             Me._dtSource = values
-            ' Each assignment adds columns and rows to what the list already shows.
+            ' Each assignment replaces the columns and rows the list shows.
+            lsvCatalogo.Clear()
             AddControl()
         End Set
     End Property
@@ -63,6 +64,7 @@ Public Class CTRL_LISTVIEW_DETAILS
             ' 100.
             W = CInt(TamaHelper.Width + 20)
             Grafo.Dispose()
+            Formato.Dispose()
             Return W
         Catch ex As Exception
             MessageBox.Show("Error en la función MideString(" + ex.TargetSite.Name + "): " + ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
