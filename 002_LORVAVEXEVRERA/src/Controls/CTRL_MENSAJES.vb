@@ -162,6 +162,7 @@ Public Class CTRL_MENSAJES
                 ' The record is deleted from storage first, so the row leaves the screen only if
                 ' Delete did not throw.
                 dtMENSAJES.Rows.Remove(row)
+                tmrTimer.Enabled = True
             End If
         Catch ex As Exception
             MessageBox.Show("btnBorrar_Click_ :" & ex.Message)
@@ -567,6 +568,15 @@ Public Class CTRL_MENSAJES
         RaiseEvent RegresarClick(sender, New EventArgs)
         ' The event is raised before Dispose so handlers still receive a live control as sender.
         Dispose(True)
+    End Sub
+
+    Private Sub CTRL_MENSAJES_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+        If tmrTimer IsNot Nothing Then
+            tmrTimer.Enabled = False
+            RemoveHandler tmrTimer.Tick, AddressOf cicloConfirmacion_
+            tmrTimer.Dispose()
+            tmrTimer = Nothing
+        End If
     End Sub
 End Class
 End Namespace
