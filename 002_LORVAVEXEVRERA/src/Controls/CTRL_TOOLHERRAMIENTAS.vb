@@ -90,6 +90,7 @@ Public Class CTRL_TOOLHERRAMIENTAS
 
                 Case 5
                     Dim Frm2 As Forms.Preguntas = New Forms.Preguntas
+                    Frm = Frm2
                     Frm2.userInitials = gUsuario.Iniciales
                     Frm2.userName = gUsuario.Nombre
                     Frm2.userLevel = CStr(gUsuario.Nivel)
@@ -156,6 +157,7 @@ Public Class CTRL_TOOLHERRAMIENTAS
             newProcess.StartInfo = startInfo
             newProcess.Start()
             newProcess.WaitForExit()
+            newProcess.Dispose()
         Else
             MessageBox.Show("No puedo ejecutar la agenda", "Aviso")
         End If
