@@ -66,7 +66,7 @@ Namespace DataAccess
                 db = CStr(ds.Tables(0).Rows(Registro)("DATABASE"))
                 ' SERVER and DATABASE are joined with no separator, so SERVER must end with a path
                 ' separator. For example, "C:\datos\" and "app.mdb" give "C:\datos\app.mdb".
-                strCONN = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & srv & db & ";User ID=" & usr
+                strCONN = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & srv & db & ";User ID=" & usr & ";Password=" & pwd
             End If
 
             oleCMD = New OleDbCommand
