@@ -62,7 +62,7 @@ Public Class SqlHelper
         If SQLCSB IsNot Nothing Then
             DataBaseName = SQLCSB.InitialCatalog
         End If
-        If DataBaseName IsNot Nothing Then
+        If Not String.IsNullOrEmpty(DataBaseName) Then
             ' The match is a case-sensitive substring test, checked in the order Ebook, Estuder,
             ' Password, and the first hit wins. For example, catalog "Ventas" also matches a
             ' connection string containing "Ventas2".
@@ -143,31 +143,43 @@ Public Class SqlHelper
                     ' nothing runs and the function returns Nothing. It does not fall back to a
                     ' connection of its own.
                     If Tupl IsNot Nothing Then
-                        ' On the shared path, Parameters and CommandTimeout are not passed on. The
+                        ' On the shared path, CommandTimeout is not passed on. The
                         ' command timeout becomes the shared connection's ConnectionTimeout.
-                        Return ExecuteDatatable(SelectStatement, Tupl.Item1, Tupl.Item2)
+                        Dim SCmd As SqlCommand = New SqlCommand(SelectStatement, Tupl.Item1, Tupl.Item2)
+                        SCmd.CommandTimeout = Tupl.Item1.ConnectionTimeout
+                        If (Parameters IsNot Nothing) Then SetCommandParameters(SCmd, Parameters)
+                        Dim sda As SqlDataAdapter = New SqlDataAdapter(SCmd)
+                        Dim sdt As DataTable = New DataTable
+                        sda.Fill(sdt)
+                        SCmd.Dispose()
+                        sda.Dispose()
+                        Return sdt
                     End If
                 Else
                     Dim dt As DataTable = New DataTable
                     Dim Conn As SqlConnection = New SqlConnection(ConnectionString)
-                    Conn.Open()
-                    Dim Cmd As SqlCommand = New SqlCommand(SelectStatement, Conn)
-                    Cmd.CommandTimeout = CommandTimeout
+                    Try
+                        Conn.Open()
+                        Dim Cmd As SqlCommand = New SqlCommand(SelectStatement, Conn)
+                        Cmd.CommandTimeout = CommandTimeout
 
-                    If (Parameters IsNot Nothing) Then SetCommandParameters(Cmd, Parameters)
+                        If (Parameters IsNot Nothing) Then SetCommandParameters(Cmd, Parameters)
 
-                    Dim da As SqlDataAdapter = New SqlDataAdapter(Cmd)
+                        Dim da As SqlDataAdapter = New SqlDataAdapter(Cmd)
 
-                    da.Fill(dt)
-                    ' The DataTable is detached after Fill, so it stays usable once the connection
-                    ' is closed and disposed.
-                    Conn.Close()
+                        da.Fill(dt)
+                        ' The DataTable is detached after Fill, so it stays usable once the connection
+                        ' is closed and disposed.
+                        Conn.Close()
 
-                    If Conn IsNot Nothing Then Conn.Dispose()
-                    If Cmd IsNot Nothing Then Cmd.Dispose()
-                    If da IsNot Nothing Then da.Dispose()
+                        If Conn IsNot Nothing Then Conn.Dispose()
+                        If Cmd IsNot Nothing Then Cmd.Dispose()
+                        If da IsNot Nothing Then da.Dispose()
 
-                    Return dt
+                        Return dt
+                    Finally
+                        Conn.Dispose()
+                    End Try
                 End If
 
             Else
@@ -573,14 +585,20 @@ Public Class SqlHelper
                     End If
                 Else
                     Dim cn As SqlClient.SqlConnection = New SqlClient.SqlConnection(Connectionstring)
-                    cn.Open()
-                    Using cmd As SqlClient.SqlCommand = New SqlClient.SqlCommand(Query)
-                        cmd.Connection = cn
-                        cmd.CommandTimeout = CommandTimeout
-                        ' CloseConnection ties cn to the reader. The caller owns the reader and
-                        ' must close it to release the connection, since cn is not disposed here.
-                        Return cmd.ExecuteReader(CommandBehavior.CloseConnection)
-                    End Using
+                    Try
+                        cn.Open()
+                        Using cmd As SqlClient.SqlCommand = New SqlClient.SqlCommand(Query)
+                            cmd.Connection = cn
+                            cmd.CommandTimeout = CommandTimeout
+                            ' CloseConnection ties cn to the reader. The caller owns the reader and
+                            ' must close it to release the connection, since cn is not disposed here
+                            ' once the reader is open.
+                            Return cmd.ExecuteReader(CommandBehavior.CloseConnection)
+                        End Using
+                    Catch
+                        cn.Dispose()
+                        Throw
+                    End Try
                 End If
             Else
                 Throw New ArgumentException("No recibí los parámetros completos.")
@@ -887,8 +905,9 @@ Public Class SqlHelper
     ''' <remarks></remarks>
     Public Shared Function GetSchemaTable(ByVal SQLStatement As String, ByVal Connection As SqlConnection) As DataTable
         Using cmd As SqlCommand = New SqlCommand(SQLStatement, Connection)
-            Dim reader As SqlDataReader = cmd.ExecuteReader()
-            Return reader.GetSchemaTable()
+            Using reader As SqlDataReader = cmd.ExecuteReader()
+                Return reader.GetSchemaTable()
+            End Using
         End Using
     End Function
     ''' <summary>
@@ -1472,15 +1491,17 @@ Public Class SqlHelper
             'Primer Escenario, La Tabla Tiene la Columna num_doc
             Dim ColumnRef As String = "[" & SqlBracketName(ColumnName) & "]"
             Dim TableRef As String = "[" & SqlBracketName(TableName) & "]"
-            Dim strQuery As String = "if exists(select column_name from information_schema.columns where table_name = '" & SqlText(TableName) & "' and column_name = 'num_doc')" & vbNewLine
+            Dim strQuery As String = "if exists(select column_name from information_schema.columns where table_name = '" & SqlText(TableName) & "' and column_name = 'num_doc') select 1 else select 0"
             ' When the table has a num_doc column, only rows with num_doc > 0 are checked for
             ' repeats.
-            strQuery += "   if exists(select " & ColumnRef & " from " & TableRef & " where num_doc > 0 GROUP BY " & ColumnRef & " HAVING(COUNT(" & ColumnRef & ") > 1)) select 1 else select 0" & vbNewLine
-            strQuery += "else" & vbNewLine
-            ' COUNT of the column skips NULLs, so several NULL rows never count as a repeat. For
-            ' example, values 5, 5, 7 give a group of 5 with a count of 2, so this selects 1 and
-            ' the function returns False.
-            strQuery += "   if exists(select " & ColumnRef & " from " & TableRef & " GROUP BY " & ColumnRef & " HAVING(COUNT(" & ColumnRef & ") > 1)) select 1 else select 0"
+            If ExecuteScalar(strQuery, ConnectionString) = 1 Then
+                strQuery = "   if exists(select " & ColumnRef & " from " & TableRef & " where num_doc > 0 GROUP BY " & ColumnRef & " HAVING(COUNT(" & ColumnRef & ") > 1)) select 1 else select 0"
+            Else
+                ' COUNT of the column skips NULLs, so several NULL rows never count as a repeat. For
+                ' example, values 5, 5, 7 give a group of 5 with a count of 2, so this selects 1 and
+                ' the function returns False.
+                strQuery = "   if exists(select " & ColumnRef & " from " & TableRef & " GROUP BY " & ColumnRef & " HAVING(COUNT(" & ColumnRef & ") > 1)) select 1 else select 0"
+            End If
             Dim Result As Integer = ExecuteScalar(strQuery, ConnectionString)
             ' True means no value repeats; 1 from the query means at least one value repeats.
             If Result = 0 Then
@@ -1594,7 +1615,7 @@ Public Class SqlHelper
         ' The column always becomes nvarchar of the given length, whatever character type it had
         ' before.
         Dim strChk As String = String.Format("if exists(select character_maximum_length from information_schema.columns where character_maximum_length <> {0}) alter table [{1}] alter column [{2}] nvarchar({0});", CharacterLength, SqlBracketName(Tablename), SqlBracketName(FieldName))
-        ExecuteNonQuery(strChk, ConnectionString)
+        If GetDBFieldLength(Tablename, FieldName, ConnectionString) <> CharacterLength Then ExecuteNonQuery(strChk, ConnectionString)
         Return True
     End Function
     ''' <summary>
