@@ -142,7 +142,7 @@ Public Class Agenda
                 limpia_Texto_()
             End If
         Catch ex As Exception
-
+            MessageBox.Show("btnGrabar_Click: " & ex.Message)
         End Try
     End Sub
 
@@ -163,13 +163,13 @@ Public Class Agenda
         r = Funciones.ayudaF4x_(ds.Tables("CONTACTO"), txtNombre.Text.Trim, "Ayuda", "NOMBRE", "Nombre", "", "", "", "", "", "")
         If r IsNot Nothing Then
             txtNombre.Text = r("NOMBRE")
-            txtDireccion.Text = r("DIRECCION")
-            txtCiudad.Text = r("CIUDAD")
+            txtDireccion.Text = r("DIRECCION").ToString
+            txtCiudad.Text = r("CIUDAD").ToString
             ' ToString turns a DBNull phone value into an empty string.
             txtTelefono.Text = r("TELEFONO").ToString
             txtFax.Text = r("FAX").ToString
             txtCell.Text = r("CELULAR").ToString
-            txtComentarios.Text = r("COMENTARIO")
+            txtComentarios.Text = r("COMENTARIO").ToString
             txtEmail.Text = r("EMAIL").ToString.Trim
         End If
     End Sub
@@ -246,12 +246,12 @@ Public Class Agenda
                 dataRow = ds.Tables("CONTACTO").Rows.Find(txtNombre.Text.Trim)
                 If dataRow IsNot Nothing Then
                     txtNombre.Text = dataRow("NOMBRE")
-                    txtDireccion.Text = dataRow("DIRECCION")
-                    txtCiudad.Text = dataRow("CIUDAD")
+                    txtDireccion.Text = dataRow("DIRECCION").ToString
+                    txtCiudad.Text = dataRow("CIUDAD").ToString
                     txtTelefono.Text = dataRow("TELEFONO").ToString
                     txtFax.Text = dataRow("FAX").ToString
                     txtCell.Text = dataRow("CELULAR").ToString
-                    txtComentarios.Text = dataRow("COMENTARIO")
+                    txtComentarios.Text = dataRow("COMENTARIO").ToString
                     txtEmail.Text = dataRow("EMAIL").ToString.Trim
                     bExiste = True
                 Else
