@@ -184,10 +184,15 @@ Public Class AyudaF1
             g.DrawPath(m_Pen, m_Graph)
 
             ' The window is clipped to the drawn path. This is rebuilt on every paint.
+            Dim oldRegion As Region = Me.Region
             Me.Region = New Region(m_Graph)
+            If oldRegion IsNot Nothing Then oldRegion.Dispose()
             Me.BackColor = Color.LightGoldenrodYellow
         Catch ex As Exception
             MessageBox.Show(ex.Message)
+        Finally
+            m_Pen.Dispose()
+            m_Graph.Dispose()
         End Try
     End Sub
     Private Sub Dibuja_mensaje_(ByVal g As Graphics)
