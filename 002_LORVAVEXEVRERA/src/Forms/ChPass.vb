@@ -105,6 +105,7 @@ Public Class ChPass
     ''' formPermisivos is only set by the constructor that takes it.
     ''' </summary>
     Private Sub btnPermisos_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPermisos.Click
+        If formPermisivos Is Nothing Then Exit Sub
         formPermisivos.showDialog
     End Sub
 End Class
