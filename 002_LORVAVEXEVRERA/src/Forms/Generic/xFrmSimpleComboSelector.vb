@@ -21,6 +21,7 @@ Public Class xFrmSimpleComboSelector
     End Sub
 
     Private Sub OKSimpleButton_Click(sender As Object, e As EventArgs) Handles OKSimpleButton.Click
+        If Not FormIsValid() Then Return
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Close()
     End Sub
