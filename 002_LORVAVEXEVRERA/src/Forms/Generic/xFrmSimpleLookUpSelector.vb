@@ -21,6 +21,9 @@ Public Class xFrmSimpleLookUpSelector
     End Sub
 
     Private Sub OKSimpleButton_Click(sender As Object, e As EventArgs) Handles OKSimpleButton.Click
+        If Not FormIsValid() Then
+            Return
+        End If
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Close()
     End Sub
