@@ -24,6 +24,7 @@ Public Class xFrmSimpleMemoEditor
     End Sub
 
     Private Sub OKSimpleButton_Click(sender As Object, e As EventArgs) Handles OKSimpleButton.Click
+        If Not Me.FormIsValid() Then Exit Sub
         ' Set before closing so that ShowDialog returns OK; a modal form closed without a result
         ' reports Cancel.
         Me.DialogResult = DialogResult.OK
