@@ -14,6 +14,9 @@ Public Class xFrmSimpleNumericEditor
     Private Sub OKSimpleButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles OKSimpleButton.Click
         ' Setting OK is what tells the caller the value was accepted. Cancel returns Cancel
         ' through its designer setting.
+        If Not Me.FormIsValid() Then
+            Return
+        End If
         Me.DialogResult = DialogResult.OK
         Me.Close()
     End Sub
