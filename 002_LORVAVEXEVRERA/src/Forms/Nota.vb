@@ -13,6 +13,7 @@ Public Class Nota
     ''' the plain control name is the key.
     ''' </summary>
     Private _INDICE As String = ""
+    Private _MENSAJE As String = ""
 
     Private cForma As String
     Private cControl As String
@@ -65,6 +66,7 @@ Public Class Nota
         'Add any initialization after the InitializeComponent() call
         _CONTROL = ctrl
         txtNota.Text = msg
+        _MENSAJE = msg
         Me.ShowInTaskbar = False
     End Sub
 
@@ -107,7 +109,7 @@ Public Class Nota
             ds.Tables("ELEMENTO").PrimaryKey = dcKEY
         End If
 
-        txtNota.Text = ""
+        txtNota.Text = _MENSAJE
         cForma = _CONTROL.FindForm.Name
         cControl = _CONTROL.Name & _INDICE
         ' Sets bExiste, which decides between insert and update on save.
