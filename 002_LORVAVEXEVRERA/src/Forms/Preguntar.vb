@@ -77,6 +77,7 @@ Public Class Preguntar
             Catch ex As Exception
                 MessageBox.Show(ex.Message)
             End Try
+            oConn2.Close()
         Else
             If Me.AllowAnswerEdit = False Then
                 Me.DesactivaCaptura()
@@ -103,8 +104,9 @@ Public Class Preguntar
         Dim Numero As Integer
         Try
             If Me.ds2 IsNot Nothing Then
-                If Me.ds2.Tables(0).Rows.Count > 0 Then
-                    oFILA = Me.ds2.Tables(0).Rows(Me.ds2.Tables(0).Rows.Count - 1)
+                Dim dtFolio As DataTable = SqlHelper.ExecuteDatatable("SELECT COALESCE(MAX(FOLIO___), 0) AS FOLIO___ FROM FALLAS__", [GLOBAL].CONFIG.CONN_STRING_PASS)
+                If dtFolio.Rows.Count > 0 Then
+                    oFILA = dtFolio.Rows(0)
                     Numero = oFILA("FOLIO___")
                 End If
             Else
@@ -488,12 +490,13 @@ Public Class Preguntar
                     registros_afectados = cmdUpdate.ExecuteNonQuery()
                 End Using
             End Using
-            If registros_afectados = 0 Then
+            If registros_afectados <> 0 Then
                 MessageBox.Show("La respuesta se ha registrado correctamente")
             End If
 
         Catch ex As Exception
             MessageBox.Show("Error en AnswerQestion " & ex.Message & vbCrLf & ex.StackTrace)
+            Return False
         End Try
         Return True
     End Function
@@ -558,11 +561,12 @@ Public Class Preguntar
                 End Using
             End Using
             Me.Cursor = Cursors.Default
-            If registros_afectados = 0 Then
+            If registros_afectados <> 0 Then
                 MessageBox.Show("La pregunta se ha eliminado correctamente")
             End If
 
         Catch ex As Exception
+            Me.Cursor = Cursors.Default
             MessageBox.Show("Error en btnDelete_Click " & ex.Message & vbCrLf & ex.StackTrace)
             Exit Sub
         End Try
