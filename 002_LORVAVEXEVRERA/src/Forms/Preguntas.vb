@@ -37,6 +37,10 @@ Public Class Preguntas
 
         Catch Excep As Exception
             MessageBox.Show(Excep.Message)
+            ds = New DataSet
+            ds.Tables.Add()
+            dgLista.DataSource = ds.Tables(0)
+            Exit Sub
         End Try
 
         nCols = NombreCampos.Length
@@ -75,7 +79,7 @@ Public Class Preguntas
 
     'Metodo de conexion
     Private Sub Conectar()
-        Dim sqlConx As New SqlClient.SqlConnection
+        Dim sqlConx As SqlClient.SqlConnection = oConn
         sqlConx.ConnectionString = [GLOBAL].CONFIG.CONN_STRING_PASS
         sqlConx.Open()
     End Sub
@@ -134,7 +138,7 @@ Public Class Preguntas
         selForm = New Preguntar
         With selForm
             'Datos a enviar al form
-            .Fila = ds.Tables(0).Rows(dgLista.CurrentRowIndex)
+            .Fila = ds.Tables(0).DefaultView(dgLista.CurrentRowIndex).Row
             .Columnas = ds.Tables(0).Columns
             ' Existing entries open with Editar False. Only btnPreguntar opens the window with
             ' Editar True, to create an entry.
