@@ -192,7 +192,7 @@ Public Class ayuda
     Private Sub ayuda_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
 
-            gridMouseDownTime = DateTime.Now
+            gridMouseDownTime = DateTime.MinValue
             ' Order matters. The style maps to dtSOURCE's table name, sizing measures dtSOURCE
             ' rows, and fillLastColumn_ reads the widths that AutoSizeTable sets.
             FilterDataTable_()
@@ -332,7 +332,7 @@ Public Class ayuda
         Dim gr As Graphics = Graphics.FromHwnd(ucrGrid.Handle)
         Dim sf As New StringFormat(StringFormat.GenericTypographic)
         ' Text is measured in a 500 px layout box, so no measured width goes past 500.
-        Dim text_size As SizeF = gr.MeasureString(dtSOURCE.Columns(col).ColumnName, ucrGrid.Font, 500, sf)
+        Dim text_size As SizeF = gr.MeasureString(ucrGrid.TableStyles(0).GridColumnStyles(col).HeaderText, ucrGrid.Font, 500, sf)
         wid = text_size.Width
         For row = 0 To row_count - 1
             text_size = gr.MeasureString(dtSOURCE.Rows(row).Item(net_column_name).ToString, ucrGrid.Font, 500, sf)
@@ -356,6 +356,7 @@ Public Class ayuda
         If DateTime.Now < gridMouseDownTime.AddMilliseconds(SystemInformation.DoubleClickTime) Then
             MessageBox.Show("GridDoubleClick")
         End If
+        gridMouseDownTime = DateTime.Now
     End Sub
 
     Private Sub ucrGrid_GridEnterPressed_(ByVal sender As Object, ByVal e As System.EventArgs) Handles ucrGrid.GridEnterPressed_
