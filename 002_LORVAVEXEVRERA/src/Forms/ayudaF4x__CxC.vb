@@ -274,21 +274,15 @@ Public Class ayudaF4x__CxC
         Dim Filas As Integer
         ' Quotes are doubled so the words stay inside the RowFilter string literals. Split yields
         ' contadore + 1 items, so palabras(contadore) always exists.
-        Dim palabras() As String = Split(txtFiltro.Text.Replace("'", "''"), " ")
+        Dim palabras() As String = Split(EscaparLike_(txtFiltro.Text.Replace("'", "''")), " ")
         Dim Apalabra As String = palabras(0)
-        ' Only the last word is stored on each change. Earlier words keep the value they got when
-        ' they were the last word typed. Typing word by word fills Apalabra2..6 in order.
-        If contadore = 1 Then
-            Apalabra2 = palabras(1)
-        ElseIf contadore = 2 Then
-            Apalabra3 = palabras(2)
-        ElseIf contadore = 3 Then
-            Apalabra4 = palabras(3)
-        ElseIf contadore = 4 Then
-            Apalabra5 = palabras(4)
-        ElseIf contadore = 5 Then
-            Apalabra6 = palabras(5)
-        End If
+        ' Every word is stored again on each change, so Apalabra2..6 always follow the current
+        ' text, whether it was typed word by word, pasted or edited.
+        If contadore >= 1 Then Apalabra2 = palabras(1)
+        If contadore >= 2 Then Apalabra3 = palabras(2)
+        If contadore >= 3 Then Apalabra4 = palabras(3)
+        If contadore >= 4 Then Apalabra5 = palabras(4)
+        If contadore >= 5 Then Apalabra6 = palabras(5)
 
         Dim campo As String
         ' Slot N always maps to CampoN. F4 order matches the grid columns only when the fields are
@@ -334,7 +328,15 @@ Public Class ayudaF4x__CxC
         Filas = dtDATOS.DefaultView.Count
         ' The first visible row is highlighted after every filter change. With no matches,
         ' Seleccionar is disabled so there is nothing to return.
-        If Filas > 0 Then ucrGrid.Select(0) : btnSeleccionar.Enabled = True Else btnSeleccionar.Enabled = False
+        If Filas > 0 Then
+            Dim enFiltro As Boolean = txtFiltro.Focused
+            ucrGrid.CurrentRowIndex = 0
+            ucrGrid.Select(0)
+            If enFiltro Then txtFiltro.Focus()
+            btnSeleccionar.Enabled = True
+        Else
+            btnSeleccionar.Enabled = False
+        End If
     End Sub
 
     '--------------------------------------------------------------------------------------------------------------------
@@ -559,6 +561,7 @@ Public Class ayudaF4x__CxC
         If (DateTime.Now < gridMouseDownTime.AddMilliseconds(SystemInformation.DoubleClickTime)) Then
             MessageBox.Show("GridDoubleClick")
         End If
+        gridMouseDownTime = DateTime.Now
     End Sub
     '--------------------------------------------------------------------------------------------------------------------
     Private Sub returnValueSelected_()
@@ -611,6 +614,17 @@ Public Class ayudaF4x__CxC
         Loop While True
         Return cont_caracter
     End Function
+    Private Function EscaparLike_(ByVal texto As String) As String
+        Dim sb As New System.Text.StringBuilder
+        For Each c As Char In texto
+            If c = "["c OrElse c = "]"c OrElse c = "*"c OrElse c = "%"c Then
+                sb.Append("[").Append(c).Append("]")
+            Else
+                sb.Append(c)
+            End If
+        Next
+        Return sb.ToString()
+    End Function
 #End Region
 
     ''' <summary>
@@ -634,13 +648,14 @@ Public Class ayudaF4x__CxC
             ' reference number.
             Dim cmdargs As String = String.Concat(gUsuario.Login, " ", gUsuario.Password, " CCB4 ", index)
             Dim startInfo As New ProcessStartInfo(application, cmdargs)
-            Dim myProcess As New Process
-            'start the process
-            myProcess.StartInfo = startInfo
-            ' WaitForExit blocks this dialog until the viewer closes.
-            myProcess.Start()
-            'WaitForExit will wait until the process has closed
-            myProcess.WaitForExit()
+            Using myProcess As New Process
+                'start the process
+                myProcess.StartInfo = startInfo
+                ' WaitForExit blocks this dialog until the viewer closes.
+                myProcess.Start()
+                'WaitForExit will wait until the process has closed
+                myProcess.WaitForExit()
+            End Using
         Catch ex As Exception
             MessageBox.Show(String.Concat("InvoiceView_Click:", ex.Message))
         End Try
