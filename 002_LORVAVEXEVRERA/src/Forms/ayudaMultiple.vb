@@ -89,9 +89,8 @@ Public Class ayudaMultiple
             ' Ticking all or none gives "*" and leaves Valores as Nothing; only a partial tick
             ' fills the array.
             If cbRaices.Count < clbLista.Items.Count And cbRaices.Count <> 0 Then
-                ' The ReDim bound is the top index, so 3 ticks give 4 slots and the last stays
-                ' Nothing.
-                ReDim aArreglo(cbRaices.Count)
+                ' The ReDim bound is the top index, so 3 ticks give a bound of 2 and 3 slots.
+                ReDim aArreglo(cbRaices.Count - 1)
                 If cbRaices.Count < dtDATOS.Rows.Count Then
                     For Each objSELECCIONADO In cbRaices
                         ' The checked index is used as a row number, so list order must match the
