@@ -81,7 +81,11 @@ Public Class frmFAQSubjects
             row = dtTable.NewRow
             row.Item("dessis99") = txtNewType.Text.Trim
             ' Next excludes its upper bound, so ids run from 1000 to 9999.
-            row.Item("id") = rnd.Next(1000, 10000)
+            Dim newId As Integer = rnd.Next(1000, 10000)
+            Do While dtTable.Select("id=" & newId, "", DataViewRowState.CurrentRows).Length > 0
+                newId = rnd.Next(1000, 10000)
+            Loop
+            row.Item("id") = newId
             dtTable.Rows.Add(row)
             '' Seleccionamos el valor anterior
             lstActTypes.SelectedValue() = row.Item("id")
