@@ -37,6 +37,7 @@ Public Class frmLlenaTabla
 	End Sub
 
 	Private Sub LlenaTabla()
+		Dim con As SqlConnection = Nothing
 		Try
 			Me.Cursor = Cursors.WaitCursor
 			Try
@@ -45,7 +46,7 @@ Public Class frmLlenaTabla
 			End Try
 
 			Dim dtr As DialogResult
-			Dim con As New SqlConnection(_ConnString)
+			con = New SqlConnection(_ConnString)
 			' Count query reuses everything from the first "FROM" onward, e.g. "select a from t
 			' where x=1" becomes "SELECT COUNT(*) FROM T WHERE X=1;".
 			Dim cmd As New SqlCommand("SELECT COUNT(*) " & Mid(_Query.Trim.ToUpper, InStr(_Query.Trim.ToUpper, "FROM")) & ";", con)
@@ -102,8 +103,10 @@ Public Class frmLlenaTabla
 			End If
 
 		Catch ex As Exception
+			_dtTABLA = Nothing
 			MessageBox.Show("Error en la función LlenaTabla(" & ex.TargetSite.Name.Trim() & "): " & ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
 		Finally
+			If con IsNot Nothing Then con.Dispose()
 			pgbReporte.Visible = False
 			Me.Cursor = Cursors.Default
 		End Try
