@@ -105,18 +105,25 @@ Public Class frmPagosAfactura
             ' message, and the empty-window check below never runs.
             Titulo2Label.Text = "SALDO:  $" & String.Format("{0:n2}", Convert.ToDecimal(Saldo)) & " pesos"
 
-            ' When no rows came back, the form closes while it is still loading, so the caller
+            ' When no rows came back, the form closes as soon as loading has finished, so the caller
             ' never sees it.
             If lEsconderVentanaVacia Then
                 If dtiPolizas.Rows.Count = 0 Then
-                    Me.Close()
-                    MyBase.Dispose()
+                    Me.BeginInvoke(New MethodInvoker(AddressOf CerrarVentanaVacia))
                     Exit Sub
                 End If
             End If
         Catch ex As Exception
             MessageBox.Show("frmClientesCtaAltaAutomatica_Load: " & ex.Message)
         End Try
+    End Sub
+
+    Private Sub CerrarVentanaVacia()
+        If Me.IsDisposed Then
+            Exit Sub
+        End If
+        Me.Close()
+        MyBase.Dispose()
     End Sub
 
     Private Sub LoadNumericalTotals()
