@@ -8,7 +8,7 @@ Public Class mensajes_visor
     ''' The caller reads ReturnRequested and action after the window is disposed. True means back or
     ''' Escape. False means navigate, with action 1 for next and 2 for previous.
     ''' </summary>
-    Public ReturnRequested As Boolean = False
+    Public ReturnRequested As Boolean = True
     Public action As Integer = 1
     ''' <summary>
     ''' Set firstRecord and lastRecord before the form loads, because Load copies them into the
