@@ -75,6 +75,9 @@ Public Class xLogin
             ' The form stays open when the schedule check fails, so the user can retry.
             If validaUsuario_(_USUARIO) Then
                 Me.Close()
+            Else
+                _USUARIO.Nivel = 99
+                _USUARIO.Existe = False
             End If
 
         Else
