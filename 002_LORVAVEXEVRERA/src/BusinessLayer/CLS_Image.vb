@@ -117,6 +117,7 @@ Public Class CLS_Image
             grph_.DrawImage(myBitmapaux, 0, 0, myAuxBitmap.Width, myAuxBitmap.Height)
             grph_.Dispose()
             myBitmapaux.Dispose()
+            myAuxBitmap.Dispose()
 
             Graph.Dispose()
             Graph = Nothing
