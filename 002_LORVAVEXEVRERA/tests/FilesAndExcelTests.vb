@@ -27,9 +27,8 @@ Public Class FilesAndExcelTests
         Dim folder = TempFolder()
         Dim zipFile = Path.Combine(folder, "datos.zip")
         Assert.True(CLS_Zip.CompressFile("datos.xml", "<a>ñ</a>", zipFile))
-        Dim outDir = Path.Combine(folder, "out")
-        CLS_Zip.DecompressFile(zipFile, outDir)
-        Assert.Equal("<a>ñ</a>", File.ReadAllText(Path.Combine(outDir, "datos.xml")))
+        Dim outFile = Path.Combine(folder, "out", "datos.xml")
+        Assert.Equal("<a>ñ</a>", File.ReadAllText(CLS_Zip.DecompressFile(zipFile, outFile)))
     End Sub
 
     <Fact>
