@@ -20,6 +20,7 @@ Public Class FilesAndExcelTests
         Dim back = CType(CLS_Xml.DeserializeXmlIntoObject(xml, GetType(Persona)), Persona)
         Assert.Equal("Ana & Luis", back.Nombre)
         Assert.Equal(7, back.Edad)
+        Assert.True(CLS_Xml.WriteXMLString(Path.Combine(TempFolder(), "persona.xml"), "<a>1</a>"))
     End Sub
 
     <Fact>
@@ -31,6 +32,17 @@ Public Class FilesAndExcelTests
         Assert.Equal("<a>ñ</a>", File.ReadAllText(CLS_Zip.DecompressFile(zipFile, outFile)))
     End Sub
 
+    ''' <summary>A stream that hands out one byte a read, as a network stream may.</summary>
+    Private Class OneByteAtATimeStream
+        Inherits MemoryStream
+        Public Sub New(ByVal data As Byte())
+            MyBase.New(data)
+        End Sub
+        Public Overrides Function Read(ByVal buffer As Byte(), ByVal offset As Integer, ByVal count As Integer) As Integer
+            Return MyBase.Read(buffer, offset, Math.Min(count, 1))
+        End Function
+    End Class
+
     <Fact>
     Public Sub FileAccess_WriteReadMove()
         Dim folder = TempFolder()
@@ -39,6 +51,7 @@ Public Class FilesAndExcelTests
         Assert.Equal("hola", CLS_FileAccess.ReadTextFile(f))
         Assert.True(CLS_FileAccess.WriteFile(f, {1, 2, 3}))
         Assert.Equal(New Byte() {1, 2, 3}, CLS_FileAccess.GetFileAsByteArray(f))
+        Assert.Equal(New Byte() {1, 2, 3}, CLS_FileAccess.GetStreamAsByteArray(New OneByteAtATimeStream({1, 2, 3})))
         Dim target = Path.Combine(folder, "dest")
         Directory.CreateDirectory(target)
         Assert.True(CLS_FileAccess.MoveToDirectory(f, target))
