@@ -11,6 +11,7 @@ Public Class HelpersTests
         Assert.Equal("CIENTO VEINTIUN", CLS_Numeric.Num2Text(121))
         Assert.Equal("DOS MIL QUINIENTOS", CLS_Numeric.Num2Text(2500))
         Assert.Equal("UN MILLON", CLS_Numeric.Num2Text(1000000))
+        Assert.Equal("DOS MILLONES QUINIENTOS MIL", CLS_Numeric.Num2Text(2500000))
         Assert.Equal("(-)DIEZ", CLS_Numeric.Num2Text(-10))
     End Sub
 
