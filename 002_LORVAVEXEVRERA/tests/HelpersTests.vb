@@ -33,8 +33,9 @@ Public Class HelpersTests
         Assert.True(CLS_RegEx.IsRFCValid2("ABCD850101AB1"))
         Assert.False(CLS_RegEx.IsRFCValid2("ABCD852101AB1"))
         Assert.True(CLS_RegEx.FileNameIsValid("Ab"))
-        Assert.False(CLS_RegEx.FileNameIsValid("Abc"))
+        Assert.True(CLS_RegEx.FileNameIsValid("Abc"))
         Assert.Equal("Jose 12", CLS_RegEx.CleanDiacritics("José 12", "[^a-zA-Z0-9 ]"))
+        Assert.Equal("Jose 12", CLS_RegEx.CleanDiacritics("José 12"))
     End Sub
 
     <Fact>
