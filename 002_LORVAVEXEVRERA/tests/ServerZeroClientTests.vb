@@ -57,4 +57,22 @@ Public Class ServerZeroClientTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub Sockets_MultipleMessage_ServerClosesBeforeTerminator()
+        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        listener.Start()
+        Threading.Tasks.Task.Run(Sub()
+                                     Using peer = listener.AcceptTcpClient()
+                                         Dim request(255) As Byte
+                                         peer.GetStream().Read(request, 0, request.Length)
+                                         peer.GetStream().Write(Text.Encoding.ASCII.GetBytes("hola"), 0, 4)
+                                     End Using
+                                 End Sub)
+        Try
+            Assert.Equal("hola", CLS_Sockets.MultipleMessage("127.0.0.1", CType(listener.LocalEndpoint, Net.IPEndPoint).Port, 5000, "ping"))
+        Finally
+            listener.Stop()
+        End Try
+    End Sub
+
 End Class
