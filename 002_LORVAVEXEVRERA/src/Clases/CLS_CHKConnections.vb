@@ -48,22 +48,23 @@ Namespace Clases
         Public Sub CloseWithCommit()
             Try
                 ' These commits run one after another, not as one transaction. If a later commit
-                ' throws, the earlier ones stay committed.
-                Me.TransactionEbook.Commit()
-                Me.TransactionEstuder.Commit()
-                Me.TransactionPassword.Commit()
+                ' throws, the earlier ones stay committed, but every connection is still closed.
+                Try
+                    Me.TransactionEbook.Commit()
+                    Me.TransactionEstuder.Commit()
+                    Me.TransactionPassword.Commit()
+                Finally
+                    Me.ConnectionEbook.Close()
+                    Me.ConnectionEbook.Dispose()
 
-                Me.ConnectionEbook.Close()
-                Me.ConnectionEbook.Dispose()
+                    Me.ConnectionEstuder.Close()
+                    Me.ConnectionEstuder.Dispose()
 
-                Me.ConnectionEstuder.Close()
-                Me.ConnectionEstuder.Dispose()
+                    Me.ConnectionPassword.Close()
+                    Me.ConnectionPassword.Dispose()
 
-                Me.ConnectionPassword.Close()
-                Me.ConnectionPassword.Dispose()
-
-                ' The shared holder is cleared only when every earlier step succeeded.
-                SqlHelper.CHKConnections = Nothing
+                    SqlHelper.CHKConnections = Nothing
+                End Try
             Catch ex As Exception
                 Throw New Exception($"CloseWithCommit: {ex.Message}")
             End Try
