@@ -10,8 +10,7 @@ Namespace Classes
 <Serializable()>
 Public Class CLS_PERMISOS
     ''' <summary>
-    ''' The array has 101 slots (0 to 100). Save(UserID) writes all 101, the other save methods only
-    ''' write indexes 0 to 99, while Copy carries all 101.
+    ''' The array has 101 slots (0 to 100). The save methods write all 101, and Copy carries all 101.
     ''' </summary>
     Private _PERMIT(100) As Boolean
     Private _SISTEMA As String
@@ -105,7 +104,7 @@ Public Class CLS_PERMISOS
             Dim I As Integer
             sql = "DELETE FROM dbROLPERMIT WHERE CVESIST='" & Replace(Me.Sistema, "'", "''") & "' AND CVEPUES=" & PuestoID.ToString & ";"
             CommandsEjecutados = DataAccess.SqlHelper.ExecuteNonQuery(sql, [GLOBAL].CONFIG.CONN_STRING_PASS)
-            For I = 0 To 99 Step 1
+            For I = 0 To 100 Step 1
                 If Me(I) Then
                     sql = "INSERT INTO dbROLPERMIT" _
                           & " (CVEPUES,CVESIST,PERMISO)" _
@@ -134,7 +133,7 @@ Public Class CLS_PERMISOS
             Dim I As Integer
             sql = "DELETE FROM dbGROUPPERMIT WHERE CVESIST='" & Replace(Me.Sistema, "'", "''") & "' AND GROUP_ID=" & GroupID.ToString & ";"
             CommandsEjecutados = DataAccess.SqlHelper.ExecuteNonQuery(sql, [GLOBAL].CONFIG.CONN_STRING_PASS)
-            For I = 0 To 99 Step 1
+            For I = 0 To 100 Step 1
                 If Me(I) Then
                     sql = "INSERT INTO dbGROUPPERMIT" _
                           & " (GROUP_ID,CVESIST,PERMISO)" _
@@ -181,7 +180,7 @@ Public Class CLS_PERMISOS
             Dim I As Integer
             sql = "DELETE FROM dbTABPERMIT WHERE CVESIST='" & Replace(Me.Sistema, "'", "''") & "' AND CVEUSER=" & UserID.ToString & ";"
               CommandsEjecutados = DataAccess.SqlHelper.ExecuteNonQuery(sql , ConexionStringsP)
-            For I = 0 To 99 Step 1
+            For I = 0 To 100 Step 1
                 If Me(I) Then
                     sql = "INSERT INTO dbTABPERMIT" _
                           & " (CVEUSER,CVESIST,PERMISO)" _
