@@ -83,7 +83,7 @@ Public Class SqlHelper
                 ' must follow the value, or Substring throws. The keyword must be spelled exactly
                 ' this way.
                 DataBaseName = ConnectionString.Substring(AskPos, ConnectionString.IndexOf(";", AskPos) - AskPos)
-                If DataBaseName IsNot Nothing Then
+                If Not String.IsNullOrEmpty(DataBaseName) Then
                     If CHKConnections.ConnectionEbook.ConnectionString.Contains(DataBaseName) Then
                         Return New Tuple(Of SqlConnection, SqlTransaction)(CHKConnections.ConnectionEbook, CHKConnections.TransactionEbook)
                     ElseIf CHKConnections.ConnectionEstuder.ConnectionString.Contains(DataBaseName) Then
