@@ -38,6 +38,23 @@ Public Class SqlTests
     End Sub
 
     <Fact>
+    Public Sub SqlHelper_SharedConnections_PassTheParameters()
+        With Global.LORVAVEX.EVRERA.GLOBAL.CONFIG
+            Dim estuder As String = .EstuderConnectionString
+            .EstuderConnectionString = .SystemConnectionString
+            Dim chk As New Clases.CLS_CHKConnections
+            chk.StartConnectionsAndTransactions()
+            SqlHelper.CHKConnections = chk
+            Try
+                Assert.Equal(5, CInt(SqlHelper.ExecuteDatatable("SELECT @n AS N", New Hashtable From {{"@n", 5}}, Pass, 30).Rows(0)("N")))
+            Finally
+                chk.CloseWithRollBack()
+                .EstuderConnectionString = estuder
+            End Try
+        End With
+    End Sub
+
+    <Fact>
     Public Sub SqlHelper_StoredProcedureWithOutputParameter()
         SqlHelper.ExecuteNonQuery("CREATE PROCEDURE spSuma @a int, @b int, @total int OUTPUT AS SET @total = @a + @b; SELECT @a * @b", Pass)
         Dim outputs As New Hashtable From {{"@total", Nothing}}
