@@ -55,6 +55,14 @@ Public Class SqlTests
     End Sub
 
     <Fact>
+    Public Sub SqlHelper_ResizeCharacterDBField_LeavesAColumnOfThatLengthAlone()
+        SqlHelper.ExecuteNonQuery("CREATE TABLE tTalla (CLAVE varchar(10) NOT NULL, NOMBRE nvarchar(20))", Pass)
+        SqlHelper.ResizeCharacterDBField("tTalla", "CLAVE", 10, Pass)
+        SqlHelper.ResizeCharacterDBField("tTalla", "NOMBRE", 30, Pass)
+        Assert.Equal({"varchar 10", "nvarchar 30"}, SqlHelper.ExecuteDatatable("SELECT DATA_TYPE, CHARACTER_MAXIMUM_LENGTH FROM information_schema.columns WHERE table_name = 'tTalla' ORDER BY ORDINAL_POSITION", Pass).Rows.Cast(Of DataRow).Select(Function(r) r(0) & " " & r(1)))
+    End Sub
+
+    <Fact>
     Public Sub SqlHelper_StoredProcedureWithOutputParameter()
         SqlHelper.ExecuteNonQuery("CREATE PROCEDURE spSuma @a int, @b int, @total int OUTPUT AS SET @total = @a + @b; SELECT @a * @b", Pass)
         Dim outputs As New Hashtable From {{"@total", Nothing}}
