@@ -82,6 +82,17 @@ Public Class SqlTests
     End Sub
 
     <Fact>
+    Public Sub Usuario_UpdateWithNoGroupList_KeepsTheGroupAndPermission100()
+        Dim id As Integer = NewUser("marta", "Clave2")
+        Dim usr As CLS_USUARIO = CLS_USUARIO.GetUsuaurioByLogin_("marta")
+        usr.GroupsIds.Clear()
+        usr.Permisos = New CLS_PERMISOS With {.Sistema = "7"} : usr.Permisos(100) = True
+        usr.UpdateUser()
+        Assert.Equal(usr.GroupId, CInt(SqlHelper.ExecuteScalar("SELECT GROUP_ID FROM dbREL_GROUP_USER WHERE USER_ID = " & id, Pass)))
+        Assert.True(CLS_PERMISOS.GetPermisosByUserAndSystem_(7, id)(100))
+    End Sub
+
+    <Fact>
     Public Sub Login_LetsInTheUserAndRefusesAWrongPassword()
         NewUser("lucia", "Secreta9")
         Dim usr As New CLS_USUARIO
