@@ -93,6 +93,13 @@ Public Class SqlTests
     End Sub
 
     <Fact>
+    Public Sub Usuario_GetAllListsAUserWithoutGroup()
+        Dim id As Integer = NewUser("sofia", "Clave3")
+        SqlHelper.ExecuteNonQuery("DELETE FROM dbREL_GROUP_USER WHERE USER_ID = " & id, Pass)
+        Assert.Contains("sofia", CLS_USUARIO.GetAllUsuario_(Pass).Rows.Cast(Of DataRow).Select(Function(r) r("LOGIN").ToString))
+    End Sub
+
+    <Fact>
     Public Sub Login_LetsInTheUserAndRefusesAWrongPassword()
         NewUser("lucia", "Secreta9")
         Dim usr As New CLS_USUARIO
