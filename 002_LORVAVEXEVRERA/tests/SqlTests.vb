@@ -100,6 +100,15 @@ Public Class SqlTests
     End Sub
 
     <Fact>
+    Public Sub Puesto_DaysSetOutOfOrder_AreStoredInTheirPlaces()
+        Dim puesto As New CLS_PUESTO With {.Clave = "PMAR", .Descripcion = "Martes", .Nivel = 1, .DiaInicio = 1, .DiaFin = 31}
+        puesto.Martes = True : puesto.Viernes = True
+        puesto.Insert()
+        Dim back As CLS_PUESTO = CLS_PUESTO.GetPuestoByClave_("PMAR")
+        Assert.Equal((False, True, False, True), (back.Lunes, back.Martes, back.Jueves, back.Viernes))
+    End Sub
+
+    <Fact>
     Public Sub Login_LetsInTheUserAndRefusesAWrongPassword()
         NewUser("lucia", "Secreta9")
         Dim usr As New CLS_USUARIO
