@@ -156,6 +156,15 @@ Public Class SqlTests
     End Sub
 
     <Fact>
+    Public Sub Items_DeletingAParent_RemovesItsFiles()
+        Dim sist As String = Global.LORVAVEX.EVRERA.GLOBAL.CONFIG.CONN_STRING_SIST
+        Dim padre As Integer = CInt(SqlHelper.ExecuteScalar("INSERT INTO dbNIVMEN00 (IDPADRE00, CLAVES00) VALUES (0, 'PADRE'); SELECT @@IDENTITY", sist))
+        SqlHelper.ExecuteNonQuery("INSERT INTO dbNIVMEN00 (IDPADRE00, CLAVES00) VALUES (" & padre & ", 'HIJO'); INSERT INTO dbDBFILE01 (IDPADRE01, TIPO01) VALUES (" & padre & ", 1)", sist)
+        Call New CLS_ITEMS().Deleted(padre)
+        Assert.Equal(0, CInt(SqlHelper.ExecuteScalar("SELECT COUNT(*) FROM dbDBFILE01 WHERE IDPADRE01 = " & padre, sist)))
+    End Sub
+
+    <Fact>
     Public Sub Agenda_CommandBuilderInsertsUpdatesAndDeletes()
         Dim da As New CLS_DATA(Global.LORVAVEX.EVRERA.GLOBAL.CONFIG.CONN_STRING_PASS)
         Dim ds As New DataSet("AGENDA")
