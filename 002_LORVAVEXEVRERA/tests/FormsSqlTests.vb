@@ -42,6 +42,17 @@ Public Class FormsSqlTests
     End Sub
 
     <Fact>
+    Public Sub ChPass_PermisosWithoutAFormKeepsTheDialog()
+        ' The toolbar opens ChPass with no permissions form.
+        Dim ui = UiDriver.When(Of Forms.ChPass)(Sub(d)
+                                                    UiDriver.Click(d, "btnPermisos")
+                                                    UiDriver.Click(d, "btnCancelar")
+                                                End Sub)
+        Funciones.ChPass_(Classes.CLS_USUARIO.GetUsuaurioByLogin_("cruz"))
+        ui.Done()
+    End Sub
+
+    <Fact>
     Public Sub Agenda_GrabarStoresTheContact()
         Dim ui = UiDriver.When(Of Forms.Agenda)(Sub(d)
                                                     UiDriver.Ctl(Of TextBox)(d, "txtNombre").Text = "LUIS RUIZ"
