@@ -67,6 +67,22 @@ Public Class FormsSqlTests
     End Sub
 
     <Fact>
+    Public Sub Agenda_ContactWithoutAddressIsShownOnLeavingTheName()
+        UiSqlFixture.Exec("INSERT INTO dbAGENDA (NOMBRE, TELEFONO) VALUES ('EVA SOTO', '5559876')")
+        Dim shown As String = Nothing
+        Dim ui = UiDriver.When(Of Forms.Agenda)(Sub(d)
+                                                    UiDriver.Ctl(Of TextBox)(d, "txtNombre").Focus()
+                                                    UiDriver.Ctl(Of TextBox)(d, "txtNombre").Text = "EVA SOTO"
+                                                    UiDriver.Ctl(Of TextBox)(d, "txtTelefono").Focus()   ' leaving the name looks the contact up
+                                                    shown = UiDriver.Ctl(Of TextBox)(d, "txtTelefono").Text
+                                                    UiDriver.Click(d, "btnSalir")
+                                                End Sub)
+        Funciones.Agenda_()
+        ui.Done()
+        Assert.Equal("5559876", shown)
+    End Sub
+
+    <Fact>
     Public Sub Nota_GrabarStoresTheNoteOfTheControl()
         Dim host As New Form With {.Name = "frmClientes"}
         Dim box As New TextBox With {.Name = "txtCliente"}
