@@ -250,6 +250,31 @@ Public Class FormsSqlTests
     End Sub
 
     <Fact>
+    Public Sub Mensajes_NoticeShortlyAfterMidnightFiresTheDayBefore()
+        Dim ui = UiDriver.When(Of Forms.Mensajes)(Sub(d)
+                                                      UiDriver.Click(d, "btnBandera")
+                                                      UiDriver.Click(d, "btnAviso")
+                                                  End Sub).Then(Of Controls.CTRL_BANDERAS)(Sub(c)
+                                                                                              Dim m = c.FindForm()
+                                                                                              UiDriver.Ctl(Of TextBox)(c, "txtMensaje").Text = "Guardia nocturna"
+                                                                                              UiDriver.Ctl(Of TextBox)(c, "txtIniciales").Focus()
+                                                                                              UiDriver.Type("BEN")
+                                                                                              UiDriver.Ctl(Of TextBox)(c, "txtAsunto").Focus()
+                                                                                              UiDriver.Ctl(Of DateTimePicker)(c, "dtpInicio").Value = New Date(2024, 3, 10)
+                                                                                              UiDriver.Ctl(Of NumericUpDown)(c, "numHour").Value = 0
+                                                                                              UiDriver.Ctl(Of NumericUpDown)(c, "numMinute").Value = 10
+                                                                                              UiDriver.Ctl(Of ComboBox)(c, "cmbAviso").SelectedIndex = 2   ' 30 minutos
+                                                                                              UiDriver.Click(c, "btnGrabar")
+                                                                                              m.Close()
+                                                                                          End Sub)
+        Funciones.Mensajes_(Classes.CLS_USUARIO.GetUsuaurioByLogin_("ana"))
+        ui.Done()
+        Dim r = UiSqlFixture.Query("SELECT MHRACAP77, MFHAINI77 FROM dbMENSAJES WHERE MLINEA177 = 'Guardia nocturna'").Rows(0)
+        Assert.Equal("23:40:00", r(0).ToString())
+        Assert.Equal(New Date(2024, 3, 9), CDate(r(1)).Date)
+    End Sub
+
+    <Fact>
     Public Sub Toolbar_EachButtonOpensItsTool()
         Dim host As New Form
         host.Controls.Add(New Controls.CTRL_TOOLHERRAMIENTAS(Classes.CLS_USUARIO.GetUsuaurioByLogin_("ana"), host) With {.Dock = DockStyle.Top})
