@@ -275,6 +275,31 @@ Public Class FormsSqlTests
     End Sub
 
     <Fact>
+    Public Sub Mensajes_SortedNoticeListOpensTheChosenNotice()
+        For Each n In {"'Primero', '2024-01-05'", "'Segundo', '2024-02-05'"}
+            UiSqlFixture.Exec("INSERT INTO dbMENSAJES (MTIPO__77, MSTATUS77, MCVEDES77, MNOMORI77, MFHACAP77, MHRACAP77, MSENDER77, MCONFIRM77, MLINEA277, MLINEA377, MLINEA177, MFHAINI77) " &
+                              "VALUES ('A', 'N', 2, 'BENITO DIAZ', getdate(), '09:00:00', 2, 0, '', '', " & n & ")")
+        Next
+        Dim shown As String = Nothing
+        Dim ui = UiDriver.When(Of Forms.Mensajes)(Sub(d)
+                                                      UiDriver.Click(d, "btnBandera")
+                                                      UiDriver.Click(d, "btnEditar")
+                                                  End Sub).Then(Of Controls.CTRL_LISTA)(Sub(l)
+                                                                                           Dim grid = UiDriver.Ctl(Of DataGrid)(l, "dgBanderas")
+                                                                                           CType(grid.DataSource, DataTable).DefaultView.Sort = "MFHAINI77 DESC"   ' as a click on the date header does
+                                                                                           grid.CurrentCell = New DataGridCell(1, 0)
+                                                                                           grid.CurrentCell = New DataGridCell(0, 0)
+                                                                                           UiDriver.Click(l, "btnSeleccionar")
+                                                                                       End Sub).Then(Of Controls.CTRL_BANDERAS)(Sub(c)
+                                                                                                                                   shown = UiDriver.Ctl(Of TextBox)(c, "txtMensaje").Text
+                                                                                                                                   c.FindForm().Close()
+                                                                                                                               End Sub)
+        Funciones.Mensajes_(Classes.CLS_USUARIO.GetUsuaurioByLogin_("ben"))
+        ui.Done()
+        Assert.Equal("Segundo", shown)
+    End Sub
+
+    <Fact>
     Public Sub Toolbar_EachButtonOpensItsTool()
         Dim host As New Form
         host.Controls.Add(New Controls.CTRL_TOOLHERRAMIENTAS(Classes.CLS_USUARIO.GetUsuaurioByLogin_("ana"), host) With {.Dock = DockStyle.Top})
