@@ -171,6 +171,22 @@ Public Class FormsTests
     End Sub
 
     <Fact>
+    Public Sub CtrlListviewDetails_NewSourceReplacesTheShownTable()
+        Dim host As New Form
+        host.Controls.Add(New Controls.CTRL_LISTVIEW_DETAILS With {.Dock = DockStyle.Fill})
+        Dim ui = UiDriver.When(Of Controls.CTRL_LISTVIEW_DETAILS)(Sub(d)
+                                                                      d.DataSource = Clientes()
+                                                                      d.DataSource = Clientes()   ' a refresh
+                                                                      Dim list = UiDriver.Ctl(Of ListView)(d, "lsvCatalogo")
+                                                                      Assert.Equal(2, list.Columns.Count)
+                                                                      Assert.Equal(3, list.Items.Count)
+                                                                      host.Close()
+                                                                  End Sub)
+        host.ShowDialog()
+        ui.Done()
+    End Sub
+
+    <Fact>
     Public Sub XFrmSimpleComboSelector_OkGivesTheChosenItem()
         Dim f As New Forms.Generic.xFrmSimpleComboSelector
         f.ComboBoxEdit.Properties.Items.AddRange({"Norte", "Sur"})
