@@ -222,6 +222,32 @@ Public Class FormsSqlTests
     End Sub
 
     <Fact>
+    Public Sub Mensajes_AfterDeletingTheNextMessageIsMarkedRead()
+        For Each n In {"Uno", "Dos"}
+            UiSqlFixture.Exec("INSERT INTO dbMENSAJES (MTIPO__77, MSTATUS77, MCVEDES77, MNOMORI77, MFHACAP77, MHRACAP77, MSENDER77, MCONFIRM77, MLINEA177) " &
+                              "VALUES ('M', 'N', 3, 'ANA LOPEZ', getdate(), '09:00', 1, 0, '" & n & "')")
+        Next
+        Dim wait = Sub()
+                       Dim until = Date.Now.AddSeconds(1.5)
+                       Do While Date.Now < until
+                           Application.DoEvents()
+                       Loop
+                   End Sub
+        Dim ui = UiDriver.When(Of Forms.Mensajes)(Sub(d)
+                                                      UiDriver.Click(d, "btnMensajes")
+                                                      UiDriver.Click(d, "btnLeer")
+                                                  End Sub).Then(Of Controls.CTRL_MENSAJES)(Sub(c)
+                                                                                              wait()   ' the shown message is marked read after a second
+                                                                                              UiDriver.Click(c, "btnBorrar")
+                                                                                              wait()
+                                                                                              c.FindForm().Close()
+                                                                                          End Sub)
+        Funciones.Mensajes_(Classes.CLS_USUARIO.GetUsuaurioByLogin_("cruz"))
+        ui.Done()
+        Assert.Equal("O", UiSqlFixture.Query("SELECT MSTATUS77 FROM dbMENSAJES WHERE MCVEDES77 = 3").Rows.Cast(Of DataRow).Single()(0).ToString())
+    End Sub
+
+    <Fact>
     Public Sub Mensajes_NoticeCreatedIsListedForEditing()
         Dim ana = Classes.CLS_USUARIO.GetUsuaurioByLogin_("ana")
         Dim listed As New List(Of String)
