@@ -156,7 +156,7 @@ Public Class ayudaF4x
     End Property
     Private Sub ayuda_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
-            gridMouseDownTime = Date.Now
+            gridMouseDownTime = Date.MinValue
             ' Establece el estilo de datatable
             SetDataTableStyle_()
             dtDATOS.DefaultView.Sort = cCAMPO1
@@ -465,6 +465,7 @@ Public Class ayudaF4x
         If Date.Now < (gridMouseDownTime.AddMilliseconds(SystemInformation.DoubleClickTime)) Then
             MessageBox.Show("GridDoubleClick")
         End If
+        gridMouseDownTime = Date.Now
     End Sub
     Private Sub returnValueSelected_()
         ' With no visible rows nothing is returned and the dialog stays open.
