@@ -200,6 +200,22 @@ Public Class FormsTests
     End Sub
 
     <Fact>
+    Public Sub XFrmSimpleComboSelector_MandatoryKeepsTheDialogOpenWithoutAChoice()
+        Dim f As New Forms.Generic.xFrmSimpleComboSelector With {.IsMandatory = True}
+        f.ComboBoxEdit.Properties.Items.AddRange({"Norte", "Sur"})
+        Dim afterOk As DialogResult
+        Dim ui = UiDriver.When(Of Forms.Generic.xFrmSimpleComboSelector)(Sub(d)
+                                                                             UiDriver.Click(d, "OKSimpleButton")
+                                                                             afterOk = d.DialogResult
+                                                                             UiDriver.Click(d, "CancelSimpleButton")
+                                                                         End Sub)
+        f.ShowDialog()
+        ui.Done()
+        Assert.Equal(DialogResult.None, afterOk)
+        Assert.Contains(ui.Messages, Function(m) m.Contains("Debe seleccionar una opción."))
+    End Sub
+
+    <Fact>
     Public Sub XFrmSimpleLookUpSelector_OkGivesTheChosenKey()
         Dim f As New Forms.Generic.xFrmSimpleLookUpSelector
         f.LookUpEdit.Properties.DataSource = Clientes()
