@@ -101,6 +101,23 @@ Public Class FormsSqlTests
     End Sub
 
     <Fact>
+    Public Sub Nota_MessageGivenIsShown()
+        Dim host As New Form With {.Name = "frmProveedores"}
+        Dim box As New TextBox With {.Name = "txtProveedor"}
+        host.Controls.Add(box)
+        host.Show()
+        Dim shown As String = Nothing
+        Dim ui = UiDriver.When(Of Forms.Nota)(Sub(d)
+                                                  shown = UiDriver.Ctl(Of TextBox)(d, "txtNota").Text
+                                                  UiDriver.Click(d, "btnSalir")
+                                              End Sub)
+        Funciones.Nota_(box, "Revisar el saldo")
+        ui.Done()
+        host.Dispose()
+        Assert.Equal("Revisar el saldo", shown)
+    End Sub
+
+    <Fact>
     Public Sub AyudaF1_AdminSavesTheHelpText()
         Dim host As New Form With {.Name = "frmPedidos"}
         Dim box As New TextBox With {.Name = "txtFolio"}
@@ -375,6 +392,52 @@ Public Class FormsSqlTests
         ui.Done()
         Dim dt = UiSqlFixture.Query("SELECT TIPEVE__, DESCR1__, STATUS__, INICIA__ FROM FALLAS__")
         Assert.Equal("P|Como cancelo una factura|1|ANA", String.Join("|", dt.Rows(0).ItemArray.Select(Function(v) v.ToString().Trim())))
+    End Sub
+
+    <Fact>
+    Public Sub Preguntar_FolioFollowsAQuestionSavedMeanwhile()
+        Dim folio As Integer
+        Dim ui = UiDriver.When(Of Forms.Preguntar)(Sub(q)
+                                                       folio = CInt(UiSqlFixture.Query("SELECT COALESCE(MAX(FOLIO___), 0) FROM FALLAS__").Rows(0)(0)) + 1
+                                                       UiSqlFixture.Exec("INSERT INTO FALLAS__ (FOLIO___, TIPEVE__, DESCR1__, STATUS__, INICIA__) VALUES (" & folio & ", 'P', 'De otro usuario', 1, 'BEN')")
+                                                       UiDriver.Ctl(Of TextBox)(q, "txtSistema").Text = "1"
+                                                       UiDriver.Ctl(Of Label)(q, "lblSistema").Text = "VENTAS"
+                                                       UiDriver.Ctl(Of TextBox)(q, "txtDescripcion").Text = "Como timbro una nota"
+                                                       UiDriver.Click(q, "btnGrabar")
+                                                       UiDriver.Click(q, "btnSalir")
+                                                   End Sub)
+        Dim f As New Forms.Preguntar With {.Editar = True, .userInitials = "ANA", .userName = "ANA LOPEZ", .userLevel = "1"}
+        f.ShowDialog()
+        UiSqlFixture.Exec("DELETE FROM FALLAS__ WHERE FOLIO___ >= " & folio)
+        ui.Done()
+        Assert.Contains(ui.Messages, Function(m) m.EndsWith("Creado Número de Folio : " & (folio + 1)))
+    End Sub
+
+    <Fact>
+    Public Sub Preguntas_SortedListOpensAndAnswersTheChosenQuestion()
+        UiSqlFixture.Exec("INSERT INTO FALLAS__ (FOLIO___, TIPEVE__, DESCR1__, CVESIS__, NOMSIS__, STATUS__, INICIA__) VALUES (901, 'P', 'Primera', 1, 'VENTAS', 1, 'BEN')")
+        UiSqlFixture.Exec("INSERT INTO FALLAS__ (FOLIO___, TIPEVE__, DESCR1__, CVESIS__, NOMSIS__, STATUS__, INICIA__) VALUES (902, 'P', 'Segunda', 1, 'VENTAS', 1, 'BEN')")
+        Dim shown As String = Nothing
+        Dim ui = UiDriver.When(Of Forms.Preguntas)(Sub(p)
+                                                       UiDriver.Click(p, "btnRevisar")
+                                                       Dim grid = UiDriver.Ctl(Of DataGrid)(p, "dgLista")
+                                                       CType(grid.DataSource, DataTable).DefaultView.Sort = "FOLIO___ DESC"   ' as a click on the FOLIO header
+                                                       grid.CurrentRowIndex = 0
+                                                       UiDriver.Click(p, "btnSeleccionar")   ' returns when Preguntar closes
+                                                       p.Close()
+                                                   End Sub).Then(Of Forms.Preguntar)(Sub(q)
+                                                                                         shown = UiDriver.Ctl(Of TextBox)(q, "txtFolio").Text
+                                                                                         UiDriver.Ctl(Of TextBox)(q, "txtDescripcionRespuesta").Text = "Desde el menu Ventas"
+                                                                                         UiDriver.Click(q, "btnGrabar")
+                                                                                     End Sub)
+        Dim f As New Forms.Preguntas With {.userInitials = "ANA", .userName = "ANA LOPEZ", .userLevel = "1"}
+        f.ShowDialog()
+        Dim dt = UiSqlFixture.Query("SELECT FOLIO___, RESP1___ FROM FALLAS__ WHERE FOLIO___ >= 901 AND RESP1___ IS NOT NULL")
+        UiSqlFixture.Exec("DELETE FROM FALLAS__ WHERE FOLIO___ >= 901")
+        ui.Done()
+        Assert.Equal("902", shown.Trim())
+        Assert.Equal("902|Desde el menu Ventas", String.Join("|", dt.Rows(0).ItemArray.Select(Function(v) v.ToString().Trim())))
+        Assert.Contains(ui.Messages, Function(m) m.Contains("La respuesta se ha registrado correctamente"))
     End Sub
 
     <Fact>
