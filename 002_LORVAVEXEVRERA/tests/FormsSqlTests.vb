@@ -20,6 +20,12 @@ Public Class FormsSqlTests
         Assert.False(Funciones.login_(usr))
         ui.Done()
         Assert.Contains(ui.Messages, Function(m) m.Contains("no tiene acceso este día  de la semana"))
+
+        Dim closed As New Classes.CLS_USUARIO
+        ui = SignIn("ben", UiSqlFixture.Password, closed).Then(Of Forms.xLogin)(Sub(d) d.Close())   ' the close box, not Cancel
+        Funciones.login_(closed)
+        ui.Done()
+        Assert.False(closed.Existe)
     End Sub
 
     <Fact>
