@@ -164,6 +164,23 @@ Public Class FormsSqlTests
         Dim row = Funciones.ayudaF4x__CxC(dt, "", "Cuentas", False, "CLAVE", "Clave", "NOMBRE", "Nombre")
         ui.Done()
         Assert.Equal("FACTURA BETA", row("NOMBRE"))
+
+        ui = UiDriver.When(Of Forms.ayudaF4x__CxC)(Sub(d)
+                                                       UiDriver.Ctl(Of DataGrid)(d, "ucrGrid").CurrentRowIndex = 1
+                                                       UiDriver.Ctl(Of TextBox)(d, "txtFiltro").Focus()
+                                                       UiDriver.Ctl(Of TextBox)(d, "txtFiltro").Text = "F"    ' row 0 highlighted again
+                                                       UiDriver.Key(Keys.Enter)
+                                                   End Sub)
+        row = Funciones.ayudaF4x__CxC(dt, "", "Cuentas", False, "CLAVE", "Clave", "NOMBRE", "Nombre")
+        ui.Done()
+        Assert.Equal("FACTURA ACME", row("NOMBRE"))
+
+        ui = UiDriver.When(Of Forms.ayudaF4x__CxC)(Sub(d)
+                                                       UiDriver.Ctl(Of TextBox)(d, "txtFiltro").Text = "F*0"   ' an asterisk inside a word: no rows
+                                                       UiDriver.Click(d, "btnCancelar")
+                                                   End Sub)
+        Assert.Null(Funciones.ayudaF4x__CxC(dt, "", "Cuentas", False, "CLAVE", "Clave", "NOMBRE", "Nombre"))
+        ui.Done()
     End Sub
 
     <Fact>
