@@ -215,6 +215,11 @@ Public Class FormsSqlTests
         ui.Done()
         Assert.Equal(2, rows)
         Assert.StartsWith("Factura #1001", title)
+
+        ui = UiDriver.Start()
+        Assert.True(Funciones.frmPagosAfacturas("1101", "1003", "0", New Date(2024, 12, 31), True))   ' no entries: closes by itself
+        ui.Done()
+        Assert.Empty(ui.Messages)
     End Sub
 
     <Fact>
