@@ -501,6 +501,12 @@ Public Class FormsSqlTests
         Assert.Equal("Traer facturas", shown.Trim())
         Assert.False(f.ReturnRequested)
         Assert.Equal(1, f.action)
+
+        Dim closed As New Forms.mensajes_visor(Classes.CLS_USUARIO.GetUsuaurioByLogin_("ben"), id) With {.firstRecord = True}
+        ui = UiDriver.When(Of Controls.CTRL_BANDERAS)(Sub(c) c.FindForm().Close())   ' the close box
+        closed.ShowDialog()
+        ui.Done()
+        Assert.True(closed.ReturnRequested)
     End Sub
 
     <Fact>
