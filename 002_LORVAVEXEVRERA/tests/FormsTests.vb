@@ -108,6 +108,7 @@ Public Class FormsTests
         Dim valores = Funciones.ayudaMultiple_(Clientes(), "NOMBRE", "CLAVE")
         ui.Done()
         Assert.Equal({"C01", "C03"}, valores.Cast(Of Object).Where(Function(v) v IsNot Nothing).Cast(Of String).ToArray())
+        Assert.Equal(2, valores.Length)
     End Sub
 
     <Fact>
