@@ -71,8 +71,8 @@ Public Class Login
             _USUARIO.Jueves = usr.Jueves
             _USUARIO.Viernes = usr.Viernes
             _USUARIO.Sabado = usr.Sabado
-            ' Existe is set before validaUsuario_ runs, so a user turned away by the schedule
-            ' still reads as existing.
+            ' Existe is set before validaUsuario_ runs; a user turned away by the schedule is reset
+            ' below to Nivel 99 and Existe False, as an unknown user.
             _USUARIO.Existe = True
             _USUARIO.Permisos = usr.Permisos
             _USUARIO.GroupId = usr.GroupId
@@ -82,6 +82,9 @@ Public Class Login
             ' stays open for another try.
             If validaUsuario_(_USUARIO) Then
                 Me.Close()
+            Else
+                _USUARIO.Nivel = 99
+                _USUARIO.Existe = False
             End If
         Else
             _USUARIO.Login = txtLogin.Text
