@@ -197,6 +197,17 @@ Public Class FormsSqlTests
         Assert.True(usr.Existe)
         Assert.Equal("ANA LOPEZ", usr.Nombre)
         Assert.False(f.bSalir)
+
+        Dim refused As New Classes.CLS_USUARIO
+        Dim g As New Forms.Login(refused)
+        ui = UiDriver.When(Of Forms.Login)(Sub(d)
+                                               UiDriver.Ctl(Of TextBox)(d, "txtLogin").Text = "ben"   ' no weekday allowed
+                                               UiDriver.Ctl(Of TextBox)(d, "txtPass").Text = UiSqlFixture.Password
+                                               UiDriver.Click(d, "btnAceptar")
+                                           End Sub).Then(Of Forms.Login)(Sub(d) d.Close())   ' the close box, not Cancel
+        g.ShowDialog()
+        ui.Done()
+        Assert.False(refused.Existe)
     End Sub
 
     <Fact>
