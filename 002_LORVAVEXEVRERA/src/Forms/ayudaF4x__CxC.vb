@@ -536,12 +536,14 @@ Public Class ayudaF4x__CxC
         BestWidth = size.Width + 20 ' handle to bigger fonts....
 
         For r = 0 To numRows - 1
+            If dtDATOS.Rows(r).RowState = DataRowState.Deleted Then Continue For
             size = g.MeasureString(dtDATOS.Rows(r).Item(colName).ToString(), ucrGrid.Font, 500, SF)
             If size.Width > BestWidth Then
                 ' beefed it up a bit to handle to larger fonts....
                 BestWidth = size.Width + 10
             End If
         Next r
+        SF.Dispose()
         g.Dispose()
         TableStyle = ucrGrid.TableStyles(0)
         TableStyle.GridColumnStyles(col).Width = BestWidth
