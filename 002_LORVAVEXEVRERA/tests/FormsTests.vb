@@ -133,6 +133,18 @@ Public Class FormsTests
         Dim seleccion = Funciones.ayudaMultiplex_(Clientes(), "", "Clientes", "CLAVE", "Clave")
         ui.Done()
         Assert.Equal("C01; C02; C03", seleccion)
+
+        Dim dt = Clientes()
+        dt.AcceptChanges()
+        dt.Rows(0).Delete()   ' deleted, not yet accepted
+        ui = UiDriver.When(Of Forms.ayudaMultiplex)(Sub(d)
+                                                        Assert.Equal(1, UiDriver.Ctl(Of ListView)(d, "lsvAyuda").Columns.Count)
+                                                        UiDriver.Click(d, "btnSelect")
+                                                        UiDriver.Click(d, "btnAceptar")
+                                                    End Sub)
+        Assert.Equal("C02; C03", Funciones.ayudaMultiplex_(dt, "", "Clientes", "CLAVE", "Clave"))
+        ui.Done()
+        Assert.Empty(ui.Messages)
     End Sub
 
     <Fact>
