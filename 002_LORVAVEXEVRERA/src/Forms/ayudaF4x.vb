@@ -208,15 +208,10 @@ Public Class ayudaF4x
         contadore = Contar_(txtFiltro.Text, " ")
         Dim Strings() As String = Split(txtFiltro.Text, " ")
         m_txt = EscaparLike_(Strings(0))
-        ' Only the word after the last space is stored on this call. Apalabra2 and Apalabra3 keep
-        ' the values stored on earlier calls.
-        If contadore = 1 Then
-            Apalabra2 = EscaparLike_(Strings(1))
-        ElseIf contadore = 2 Then
-            Apalabra3 = EscaparLike_(Strings(2))
-        ElseIf contadore = 3 Then
-            Apalabra4 = EscaparLike_(Strings(3))
-        End If
+        ' Every word is stored again on each change, so pasted or edited text is followed too.
+        If contadore >= 1 Then Apalabra2 = EscaparLike_(Strings(1))
+        If contadore >= 2 Then Apalabra3 = EscaparLike_(Strings(2))
+        If contadore >= 3 Then Apalabra4 = EscaparLike_(Strings(3))
 
         Dim m_name_campo As String
 
@@ -261,7 +256,10 @@ Public Class ayudaF4x
         If nCOUNT > 0 Then
             ' Highlights the first match so Enter or Seleccionar has a row to return. With no
             ' matches the button is disabled.
+            Dim enFiltro As Boolean = txtFiltro.Focused
+            ucrGrid.CurrentRowIndex = 0
             ucrGrid.Select(0)
+            If enFiltro Then txtFiltro.Focus()
             btnSeleccionar.Enabled = True
         Else
             btnSeleccionar.Enabled = False
@@ -442,6 +440,7 @@ Public Class ayudaF4x
         ' The header sets the minimum width plus 30 for padding.
         maxWidth = sz.Width + 30
         For r = 0 To nRows - 1
+            If dtDATOS.Rows(r).RowState = DataRowState.Deleted Then Continue For
             sz = gr.MeasureString(dtDATOS.Rows(r)(mapping).ToString, _
                                  ucrGrid.Font, _
                                  500, _
@@ -453,6 +452,7 @@ Public Class ayudaF4x
             End If
         Next 'Row
         ' Clean up.
+        sf.Dispose()
         gr.Dispose()
         ' Set the width.
         Dim tb As DataGridTableStyle = ucrGrid.TableStyles(0)
