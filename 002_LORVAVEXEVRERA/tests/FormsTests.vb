@@ -26,6 +26,16 @@ Public Class FormsTests
         Dim row = Funciones.ayudaF4x_(Clientes(), "", "Clientes", "CLAVE", "Clave", "NOMBRE", "Nombre")
         ui.Done()
         Assert.Equal("C03", row("CLAVE"))
+
+        ui = UiDriver.When(Of Forms.ayudaF4x)(Sub(d)
+                                                  UiDriver.Ctl(Of DataGrid)(d, "ucrGrid").CurrentRowIndex = 2
+                                                  UiDriver.Ctl(Of TextBox)(d, "txtFiltro").Focus()
+                                                  UiDriver.Ctl(Of TextBox)(d, "txtFiltro").Text = "C0"   ' row 0 highlighted again
+                                                  UiDriver.Key(Keys.Enter)
+                                              End Sub)
+        row = Funciones.ayudaF4x_(Clientes(), "", "Clientes", "CLAVE", "Clave", "NOMBRE", "Nombre")
+        ui.Done()
+        Assert.Equal("C01", row("CLAVE"))
     End Sub
 
     <Fact>
