@@ -133,7 +133,7 @@ Partial Public Class AyudaF4
         If dtAyuda.Columns(Col1).DataType.Equals(System.Type.GetType("System.String")) Then
             ' Prefix match on Col1, with single quotes doubled so the filter text cannot end the
             ' literal.
-            fila = dtAyuda.Select(Col1 & " LIKE '" + Replace(Filtro, "'", "''") & "%'")
+            fila = dtAyuda.Select(Col1 & " LIKE '" + Replace(System.Text.RegularExpressions.Regex.Replace(Filtro & "", "[\[\]*%]", "[$0]"), "'", "''") & "%'")
 
             'Si el tipo de dato es datetime
         ElseIf dtAyuda.Columns(Col1).DataType.Equals(System.Type.GetType("System.DateTime")) Then
@@ -184,6 +184,7 @@ Partial Public Class AyudaF4
                 OptimumSize = Graphic.MeasureString(col.Caption, DataGrid1.Font, 500, strFormat)
 
                 For Each drow As DataRow In dtAyuda.Rows
+                    If drow.RowState = DataRowState.Deleted Then Continue For
 
                     ' Null cells in the caller's table are overwritten with an empty string before
                     ' measuring.
@@ -218,6 +219,8 @@ Partial Public Class AyudaF4
 
             End If
         Next
+        strFormat.Dispose()
+        Graphic.Dispose()
 
     End Sub
 
@@ -229,7 +232,7 @@ Partial Public Class AyudaF4
 
         'Si el tipo de dato es string
         If dtAyuda.Columns(Col1).DataType.Equals(System.Type.GetType("System.String")) Then
-            fila = dtAyuda.Select(Col1 & " LIKE '" + Replace(txtfiltro.Text, "'", "''") + "%'")
+            fila = dtAyuda.Select(Col1 & " LIKE '" + Replace(System.Text.RegularExpressions.Regex.Replace(txtfiltro.Text & "", "[\[\]*%]", "[$0]"), "'", "''") + "%'")
 
             'Si el tipo de dato es datetime
         ElseIf dtAyuda.Columns(Col1).DataType.Equals(System.Type.GetType("System.DateTime")) Then
