@@ -289,11 +289,11 @@ Public Class CLS_FTP
             req.Method = WebRequestMethods.Ftp.UploadFile
             req.UseBinary = True
             req.ContentLength = MyFileInfo.Length
-            Dim stream As FileStream = MyFileInfo.OpenRead
+            Using stream As FileStream = MyFileInfo.OpenRead
             Dim BufferLength As Integer
             BufferLength = 2048
             Dim bytes As Byte() = New Byte(BufferLength) {}
-            Dim ftpstream As System.IO.Stream = req.GetRequestStream
+            Using ftpstream As System.IO.Stream = req.GetRequestStream
             Dim contentlen As Integer
             contentlen = stream.Read(bytes, 0, BufferLength)
 
@@ -304,6 +304,8 @@ Public Class CLS_FTP
 
             stream.Close()
             ftpstream.Close()
+            End Using
+            End Using
         Catch ex As Exception
             Dim Message As String = "CLS_FTP.ReplaceUploadFileUsingFTP: " & ex.Message
             Console.WriteLine(Message)
