@@ -23,4 +23,33 @@ Public Class SatelliteAndBitacoraTests
         Assert.Equal("Aviso de prueba", row("DESCBITA").ToString)
         Assert.True(bitacora.ExisteEnBitacora(Today, Today, CLS_BitacoraInfo.eType.Satellites))
     End Sub
+
+    <Fact>
+    Public Sub DeleteProject_KeepsDatabasesWhenTheirUseIsUnknown()
+        Dim cs As String = LORVAVEX.EVRERA.GLOBAL.CONFIG.SystemConnectionString
+        LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteNonQuery("CREATE DATABASE Proyecto", cs.Replace("Sistema", "master"))
+        Dim project As New CLS_ProjectInfo With {.Id = 7, .PasswordServer = New SqlClient.SqlConnectionStringBuilder(cs).DataSource, .PasswordUser = "sa", .PasswordPassword = "x", .PasswordDatabase = "Proyecto"}
+        ' The licence service can't be reached through this proxy, so the database use is unknown.
+        Dim proxy As New CLS_LicenseServiceProxy With {.ActiveService = CLS_LicenseServiceProxy.eActiveService.Minetra_Com_Mx, .Proxy = New ClosedProxy()}
+        Assert.ThrowsAny(Of Exception)(Function() proxy.DeleteProject(project))
+        Assert.Equal(1, CInt(LORVAVEX.EVRERA.DataAccess.SqlHelper.ExecuteScalar("SELECT 1", cs.Replace("Sistema", "Proyecto"))))
+    End Sub
+
+    ''' <summary>A proxy on a closed port, used for 127.0.0.1 too (a WebProxy is bypassed there).</summary>
+    Private Class ClosedProxy
+        Inherits Net.WebProxy
+        Implements Net.IWebProxy
+
+        Public Sub New()
+            MyBase.New("http://127.0.0.1:9")
+        End Sub
+
+        Public Shadows Function IsBypassed(ByVal host As Uri) As Boolean Implements Net.IWebProxy.IsBypassed
+            Return False
+        End Function
+
+        Public Shadows Function GetProxy(ByVal destination As Uri) As Uri Implements Net.IWebProxy.GetProxy
+            Return Address
+        End Function
+    End Class
 End Class
