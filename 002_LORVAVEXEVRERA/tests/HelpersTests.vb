@@ -68,6 +68,17 @@ Public Class HelpersTests
         Dim row = mapper.GetEntityRow(r)
         Assert.Equal("X1", row("CVE"))
         Assert.Equal(4, row("Cantidad"))
+        ' An empty number column leaves the property at its default.
+        dt.Rows.Add("X2", DBNull.Value, False, "n")
+        Dim obj2 As Object = New Registro()
+        mapper.FillEntityObject(obj2, dt.Rows(1))
+        Assert.Equal({"X2", "0", "n"}, {CType(obj2, Registro).Clave, CType(obj2, Registro).Cantidad.ToString, CType(obj2, Registro).Nota})
+    End Sub
+
+    <Fact>
+    Public Sub ExecutableArguments_ReadsTheNamedPiece()
+        Dim line As New ObjectModel.ReadOnlyCollection(Of String)({"", "?URLDOC=docs/USR=1&USR=u1"})
+        Assert.Equal("u1", CLS_ExecutableArguments.ArgumentRequest(line, CLS_ExecutableArguments.ArgumentNames.USR))
     End Sub
 
     <Fact>
