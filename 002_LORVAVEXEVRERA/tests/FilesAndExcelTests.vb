@@ -92,13 +92,20 @@ Public Class FilesAndExcelTests
         cat.Rows.Add("69B", "1")
         Dim fld = ds.Tables.Add("Field") : fld.Columns.Add("Fields_Id") : fld.Columns.Add("PosicionSAT") : fld.Columns.Add("Excluir") : fld.Columns.Add("FieldLORVAVEX")
         fld.Rows.Add("1", "2", "0", "NOMBRE") : fld.Rows.Add("1", "1", "0", "RFC") : fld.Rows.Add("1", "3", "1", "NOTA")
-        ds.Tables.Add("Fields").Rows.Add()
+        Dim fls = ds.Tables.Add("Fields") : fls.Columns.Add("Catalogo_Id") : fls.Columns.Add("Fields_Id") : fls.Rows.Add("1", "1")
         Dim f = Path.Combine(TempFolder(), "69.csv")
         File.WriteAllText(f, "Listado" & vbCrLf & "RFC,Nombre" & vbCrLf & "AAA010101AAA,""Empresa, SA""" & vbCrLf)
         Dim dt = CLS_Excel.GetCSVFile69New(f, ds, "69B", "")
         Assert.Equal({"RFC", "NOMBRE"}, dt.Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName).ToArray())
         Assert.Equal(1, dt.Rows.Count)
         Assert.Equal("""Empresa, SA""", dt.Rows(0)("NOMBRE"))
+        ' A bare line feed is dropped, and only it.
+        File.WriteAllText(f, "RFC" & vbCrLf & "BBB020202BBB,Otra" & vbLf & "SA" & vbCrLf)
+        Assert.Equal("OtraSA", CLS_Excel.GetCSVFile69New(f, ds, "69B", "").Rows(0)("NOMBRE"))
+        ' The catalogue's fields are those of its Fields row, whatever its id.
+        fls.Rows(0).ItemArray = {"1", "2"}
+        fld.Rows.Add("2", "1", "0", "CLAVE")
+        Assert.Equal({"CLAVE"}, CLS_Excel.GetCSVFile69New(f, ds, "69B", "").Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName).ToArray())
     End Sub
 
     <Fact>
