@@ -155,6 +155,7 @@ Public Class OutsideServersTests
         Assert.Equal("saldo1.txt", BusinessLayer.CLS_FTP.UploadFileUsingFTP(url & "facturas/", "saldo.txt", local, "cargas", "Clave1"))
         Assert.True(BusinessLayer.CLS_FTP.FileExist(url & "facturas/saldo1.txt", "cargas", "Clave1"))
         Assert.False(BusinessLayer.CLS_FTP.FileExist(url & "facturas/saldo2.txt", "cargas", "Clave1"))
+        Assert.Equal("saldo", BusinessLayer.CLS_FTP.UploadFileUsingFTP(url & "facturas/", "saldo", local, "cargas", "Clave1"))
         Assert.Equal("informe.txt", BusinessLayer.CLS_FTP.UploadFileUsingFTPToTargetFile(url & "recibos/", local, "r1.txt", "cargas", "Clave1"))
         Assert.Equal("saldo 1500", IO.File.ReadAllText(Path.Combine(root, "recibos", "r1.txt")))
 
