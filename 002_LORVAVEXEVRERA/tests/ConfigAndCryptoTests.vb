@@ -42,6 +42,8 @@ Public Class ConfigAndCryptoTests
         Assert.Equal("MINETRA", back.DbMinetraDataBase)
         Assert.Contains("Integrated Security=True", back.CONN_STRING_SIST)
         Assert.Contains("Initial Catalog=EBOOK", back.CONN_STRING_SIST)
+        back.Username = "sa" : back.Password = "a;b=c"
+        Assert.Equal("a;b=c", New SqlClient.SqlConnectionStringBuilder(back.SystemConnectionString).Password)
     End Sub
 
     <Fact>
