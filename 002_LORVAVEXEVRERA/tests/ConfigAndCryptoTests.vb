@@ -27,6 +27,8 @@ Public Class ConfigAndCryptoTests
         Assert.Equal("server=127.0.0.1;uid=sa;pwd=clave;database=PASSWORD", back.PassConnectionString)
         Assert.Equal(back.PassConnectionString, back.CONN_STRING_PASS)
         Assert.Equal("server=127.0.0.1;uid=sa;pwd=clave;database=EBOOK", back.CONN_STRING_SIST)
+        back.Password = "a;b=c"
+        Assert.Equal("a;b=c", New SqlClient.SqlConnectionStringBuilder(back.SystemConnectionString).Password)
     End Sub
 
     <Fact>

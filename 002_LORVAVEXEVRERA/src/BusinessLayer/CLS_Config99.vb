@@ -149,7 +149,7 @@ Public Class CLS_Config99
             _dbSystem = value
 
             If Not String.IsNullOrEmpty(_login) Then
-                _SystemConnectionString = String.Format("server={0};uid={1};pwd={2};database={3}", _server.Trim(), _login.Trim(), _password.Trim(), _dbSystem.Trim())
+                _SystemConnectionString = SqlHelper.SqlLoginConnectionString(_server.Trim(), _login.Trim(), _password.Trim(), _dbSystem.Trim())
             Else
                 _SystemConnectionString = String.Format("Persist Security Info=False; Integrated Security=True; Initial Catalog={0}; Server={1}", _dbSystem.Trim(), _server.Trim())
             End If
@@ -164,7 +164,7 @@ Public Class CLS_Config99
             _dbPass = value
 
             If Not String.IsNullOrEmpty(_login) Then
-                _PassConnectionString = String.Format("server={0};uid={1};pwd={2};database={3}", _serverPassword.Trim(), _loginPassword.Trim(), _passwordPassword.Trim(), _dbPass.Trim())
+                _PassConnectionString = SqlHelper.SqlLoginConnectionString(_serverPassword.Trim(), _loginPassword.Trim(), _passwordPassword.Trim(), _dbPass.Trim())
             Else
                 _PassConnectionString = String.Format("Persist Security Info=False; Integrated Security=True; Initial Catalog={0}; Server={1}", _dbPass.Trim(), _serverPassword.Trim())
             End If
@@ -179,7 +179,7 @@ Public Class CLS_Config99
             _dbEstuder = value
 
             If Not String.IsNullOrEmpty(_login) Then
-                _EstuderConnectionString = String.Format("server={0};uid={1};pwd={2};database={3}", _serverEstuder.Trim(), _loginEstuder.Trim(), _passwordEstuder.Trim(), _dbEstuder.Trim())
+                _EstuderConnectionString = SqlHelper.SqlLoginConnectionString(_serverEstuder.Trim(), _loginEstuder.Trim(), _passwordEstuder.Trim(), _dbEstuder.Trim())
             Else
                 _EstuderConnectionString = String.Format("Persist Security Info=False; Integrated Security=True; Initial Catalog={0}; Server={1}", _dbEstuder.Trim(), _serverEstuder.Trim())
             End If
@@ -264,7 +264,7 @@ Public Class CLS_Config99
         End Get
         Set(ByVal value As String)
             _LicenseServer = value
-            _LicenseConnectionString = "server=" & _LicenseServer.Trim() & ";uid=" & _LicenseLogin.Trim() & ";pwd=" & _LicensePassword.Trim() & ";database=" & _dbLicense.Trim()
+            _LicenseConnectionString = SqlHelper.SqlLoginConnectionString(_LicenseServer.Trim(), _LicenseLogin.Trim(), _LicensePassword.Trim(), _dbLicense.Trim())
         End Set
     End Property
 
@@ -274,7 +274,7 @@ Public Class CLS_Config99
         End Get
         Set(value As String)
             _LicenseLogin = value
-            _LicenseConnectionString = "server=" & _LicenseServer.Trim() & ";uid=" & _LicenseLogin.Trim() & ";pwd=" & _LicensePassword.Trim() & ";database=" & _dbLicense.Trim()
+            _LicenseConnectionString = SqlHelper.SqlLoginConnectionString(_LicenseServer.Trim(), _LicenseLogin.Trim(), _LicensePassword.Trim(), _dbLicense.Trim())
         End Set
     End Property
 
@@ -284,7 +284,7 @@ Public Class CLS_Config99
         End Get
         Set(value As String)
             _LicensePassword = value
-            _LicenseConnectionString = "server=" & _LicenseServer.Trim() & ";uid=" & _LicenseLogin.Trim() & ";pwd=" & _LicensePassword.Trim() & ";database=" & _dbLicense.Trim()
+            _LicenseConnectionString = SqlHelper.SqlLoginConnectionString(_LicenseServer.Trim(), _LicenseLogin.Trim(), _LicensePassword.Trim(), _dbLicense.Trim())
         End Set
     End Property
 
@@ -294,7 +294,7 @@ Public Class CLS_Config99
         End Get
         Set(ByVal value As String)
             _dbLicense = value
-            _LicenseConnectionString = "server=" & _LicenseServer.Trim() & ";uid=" & _LicenseLogin.Trim() & ";pwd=" & _LicensePassword.Trim() & ";database=" & _dbLicense.Trim()
+            _LicenseConnectionString = SqlHelper.SqlLoginConnectionString(_LicenseServer.Trim(), _LicenseLogin.Trim(), _LicensePassword.Trim(), _dbLicense.Trim())
         End Set
     End Property
 
@@ -366,7 +366,7 @@ Public Class CLS_Config99
 
     Private Sub SetConectionStrings()
         If Not String.IsNullOrEmpty(_login) Then
-            _SystemConnectionString = String.Format("server={0};uid={1};pwd={2};database={3}", _server.Trim(), _login.Trim(), _password.Trim(), _dbSystem.Trim())
+            _SystemConnectionString = SqlHelper.SqlLoginConnectionString(_server.Trim(), _login.Trim(), _password.Trim(), _dbSystem.Trim())
         Else
             _SystemConnectionString = String.Format("Persist Security Info=False; Integrated Security=True; Initial Catalog={0}; Server={1}", _dbSystem.Trim(), _server.Trim())
         End If
@@ -378,7 +378,7 @@ Public Class CLS_Config99
         End If
 
         If Not String.IsNullOrEmpty(_loginPassword) Then
-            _PassConnectionString = String.Format("server={0};uid={1};pwd={2};database={3}", _serverPassword.Trim(), _loginPassword.Trim(), _passwordPassword.Trim(), _dbPass.Trim())
+            _PassConnectionString = SqlHelper.SqlLoginConnectionString(_serverPassword.Trim(), _loginPassword.Trim(), _passwordPassword.Trim(), _dbPass.Trim())
         Else
             _PassConnectionString = String.Format("Persist Security Info=False; Integrated Security=True; Initial Catalog={0}; Server={1}", _dbPass.Trim(), _serverPassword.Trim())
         End If
@@ -390,7 +390,7 @@ Public Class CLS_Config99
         End If
 
         If Not String.IsNullOrEmpty(_loginEstuder) Then
-            _EstuderConnectionString = String.Format("server={0};uid={1};pwd={2};database={3}", _serverEstuder.Trim(), _loginEstuder.Trim(), _passwordEstuder.Trim(), _dbEstuder.Trim())
+            _EstuderConnectionString = SqlHelper.SqlLoginConnectionString(_serverEstuder.Trim(), _loginEstuder.Trim(), _passwordEstuder.Trim(), _dbEstuder.Trim())
         Else
             _EstuderConnectionString = String.Format("Persist Security Info=False; Integrated Security=True; Initial Catalog={0}; Server={1}", _dbEstuder.Trim(), _serverEstuder.Trim())
         End If
@@ -630,7 +630,7 @@ Public Class CLS_Config99
         value = DesencriptaDatos(value)
         _dbLicense = value
 
-        _LicenseConnectionString = "server=" & _LicenseServer.Trim() & ";uid=" & _LicenseLogin.Trim() & ";pwd=" & _LicensePassword.Trim() & ";database=" & _dbLicense.Trim()
+        _LicenseConnectionString = SqlHelper.SqlLoginConnectionString(_LicenseServer.Trim(), _LicenseLogin.Trim(), _LicensePassword.Trim(), _dbLicense.Trim())
 
     End Sub
 

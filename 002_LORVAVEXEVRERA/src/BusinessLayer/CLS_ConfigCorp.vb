@@ -755,16 +755,11 @@ Public Class CLS_ConfigCorp
     End Function
 
     ''' <summary>
-    ''' Example: "srv", "sa", "x", "main" gives "Data Source=srv;User ID=sa;Password=x;Initial Catalog=main". The values
-    ''' are quoted by SqlConnectionStringBuilder where needed.
+    ''' Example: "srv", "sa", "x", "main" gives "server=srv;uid=sa;pwd=x;database=main". A value
+    ''' that holds ';', '=' or quotes is quoted.
     ''' </summary>
     Private Shared Function GetConnectionString(ByVal Server As String, ByVal UserName As String, ByVal Password As String, ByVal DataBase As String)
-        Dim builder As New SqlConnectionStringBuilder()
-        builder.DataSource = Server
-        builder.UserID = UserName
-        builder.Password = Password
-        builder.InitialCatalog = DataBase
-        Return builder.ConnectionString
+        Return SqlHelper.SqlLoginConnectionString(Server, UserName, Password, DataBase)
     End Function
 
     Private Shared Function GetConnectionStringWinAuth(ByVal Server As String, ByVal DataBase As String)

@@ -64,10 +64,10 @@ Namespace DataAccess
                 usr = CStr(ds.Tables(0).Rows(Registro)("USUARIO"))
                 pwd = CStr(ds.Tables(0).Rows(Registro)("PASSWORD"))
                 db = CStr(ds.Tables(0).Rows(Registro)("DATABASE"))
-                ' Values are joined unescaped, so a ';' inside one starts a new key. For example,
+                ' A value holding ';' or '=' is quoted, so it stays one value. For example,
                 ' SERVER "srv01", USUARIO "app", PASSWORD "p" and DATABASE "ventas" give
                 ' "server=srv01;uid=app;pwd=p;database=ventas".
-                strCONN = "server=" & srv & ";uid=" & usr & ";pwd=" & pwd & ";database=" & db
+                strCONN = SqlHelper.SqlLoginConnectionString(srv, usr, pwd, db)
             End If
             sqlCMD = New SqlCommand
         End Sub

@@ -982,7 +982,7 @@ Public Class SqlHelper
             If Server IsNot Nothing AndAlso Server.Trim <> "" AndAlso User IsNot Nothing AndAlso User.Trim <> "" AndAlso Password IsNot Nothing AndAlso Password.Trim <> "" AndAlso Database IsNot Nothing AndAlso Database.Trim <> "" Then
                 Using cn As SqlConnection = New SqlConnection
                     With cn
-                        .ConnectionString = "server=" & Server & ";uid=" & User & ";pwd=" & Password & ";database=" & Database
+                        .ConnectionString = SqlLoginConnectionString(Server, User, Password, Database)
                         'Debemos Hacer una Transacción para determinar si existe la base de datos.
                         .Open()
                         .Close()
@@ -1375,6 +1375,19 @@ Public Class SqlHelper
         End Try
     End Function
 
+    ''' <summary>
+    ''' Joins SQL login values as "server=...;uid=...;pwd=...;database=...", leaving database out
+    ''' when it is Nothing. A value that holds ';', '=' or quotes is quoted, so it arrives whole.
+    ''' </summary>
+    Friend Shared Function SqlLoginConnectionString(ByVal Server As String, ByVal UserName As String, ByVal Password As String, Optional ByVal DataBase As String = Nothing) As String
+        Dim builder As New System.Data.Common.DbConnectionStringBuilder()
+        builder("server") = Server
+        builder("uid") = UserName
+        builder("pwd") = Password
+        If DataBase IsNot Nothing Then builder("database") = DataBase
+        Return builder.ConnectionString
+    End Function
+
     Public Shared Function BuildSQLConnectionString(ByVal Server As String, ByVal User As String, ByVal Password As String, ByVal Database As String) As String
         Try
             Dim cn As New StringBuilder
@@ -1383,10 +1396,7 @@ Public Class SqlHelper
             ' "server=srv;uid=u;pwd=p;database=Db", while ("srv","","","Db") gives
             ' "server=srv;database=Db;Integrated Security=SSPI".
             If Server <> "" AndAlso User <> "" AndAlso Password <> "" Then
-                cn.AppendFormat("server={0};", Server)
-                cn.AppendFormat("uid={0};", User)
-                cn.AppendFormat("pwd={0};", Password)
-                cn.AppendFormat("database={0}", Database)
+                cn.Append(SqlLoginConnectionString(Server, User, Password, Database))
             Else
                 cn.AppendFormat("server={0};", Server)
                 cn.AppendFormat("database={0};", Database)
@@ -1458,7 +1468,7 @@ Public Class SqlHelper
     Public Shared Function DropDatabase(ByVal Server As String, ByVal UserName As String, ByVal Password As String, ByVal Database As String) As Boolean
         Try
             ' No database is named, so this runs in the login's default database.
-            Dim strConn As String = String.Format("server={0};uid={1};pwd={2}", Server, UserName, Password)
+            Dim strConn As String = SqlLoginConnectionString(Server, UserName, Password)
             ' SINGLE_USER WITH ROLLBACK IMMEDIATE rolls back and disconnects other sessions, so
             ' the DROP in the same batch is not blocked by them.
             Dim strQuery As String = String.Format("ALTER DATABASE [{0}] SET SINGLE_USER WITH ROLLBACK IMMEDIATE;", SqlBracketName(Database))
