@@ -197,24 +197,24 @@ Public Class CLS_FTP
             ' The declared length is the local file size in bytes.
             req.ContentLength = MyFileInfo.Length
             Using stream As FileStream = MyFileInfo.OpenRead
-            Dim BufferLength As Integer
-            BufferLength = 2048
-            ' New Byte(2048) allocates 2049 bytes. Reads use only the first 2048.
-            Dim bytes As Byte() = New Byte(BufferLength) {}
-            Using ftpstream As System.IO.Stream = req.GetRequestStream
-            Dim contentlen As Integer
-            ' Read returns 0 at end of file, which ends the loop. An empty file sends no data.
-            contentlen = stream.Read(bytes, 0, BufferLength)
+                Dim BufferLength As Integer
+                BufferLength = 2048
+                ' New Byte(2048) allocates 2049 bytes. Reads use only the first 2048.
+                Dim bytes As Byte() = New Byte(BufferLength) {}
+                Using ftpstream As System.IO.Stream = req.GetRequestStream
+                    Dim contentlen As Integer
+                    ' Read returns 0 at end of file, which ends the loop. An empty file sends no data.
+                    contentlen = stream.Read(bytes, 0, BufferLength)
 
-            While contentlen <> 0
-                ftpstream.Write(bytes, 0, contentlen)
-                contentlen = stream.Read(bytes, 0, BufferLength)
-            End While
+                    While contentlen <> 0
+                        ftpstream.Write(bytes, 0, contentlen)
+                        contentlen = stream.Read(bytes, 0, BufferLength)
+                    End While
 
-            stream.Close()
-            ftpstream.Close()
-            Result = FileName & fileExt
-            End Using
+                    stream.Close()
+                    ftpstream.Close()
+                    Result = FileName & fileExt
+                End Using
             End Using
         Catch ex As Exception
             Dim Message As String = "CLS_FTP.UploadFileUsingFTP: " & ex.Message
@@ -249,22 +249,22 @@ Public Class CLS_FTP
             req.UseBinary = True
             req.ContentLength = MyFileInfo.Length
             Using stream As FileStream = MyFileInfo.OpenRead
-            Dim BufferLength As Integer
-            BufferLength = 2048
-            Dim bytes As Byte() = New Byte(BufferLength) {}
-            Using ftpstream As System.IO.Stream = req.GetRequestStream
-            Dim contentlen As Integer
-            contentlen = stream.Read(bytes, 0, BufferLength)
+                Dim BufferLength As Integer
+                BufferLength = 2048
+                Dim bytes As Byte() = New Byte(BufferLength) {}
+                Using ftpstream As System.IO.Stream = req.GetRequestStream
+                    Dim contentlen As Integer
+                    contentlen = stream.Read(bytes, 0, BufferLength)
 
-            While contentlen <> 0
-                ftpstream.Write(bytes, 0, contentlen)
-                contentlen = stream.Read(bytes, 0, BufferLength)
-            End While
+                    While contentlen <> 0
+                        ftpstream.Write(bytes, 0, contentlen)
+                        contentlen = stream.Read(bytes, 0, BufferLength)
+                    End While
 
-            stream.Close()
-            ftpstream.Close()
-            Result = MyFileInfo.Name
-            End Using
+                    stream.Close()
+                    ftpstream.Close()
+                    Result = MyFileInfo.Name
+                End Using
             End Using
         Catch ex As Exception
             Dim Message As String = "CLS_FTP.UploadFileUsingFTP: " & ex.Message
@@ -290,21 +290,21 @@ Public Class CLS_FTP
             req.UseBinary = True
             req.ContentLength = MyFileInfo.Length
             Using stream As FileStream = MyFileInfo.OpenRead
-            Dim BufferLength As Integer
-            BufferLength = 2048
-            Dim bytes As Byte() = New Byte(BufferLength) {}
-            Using ftpstream As System.IO.Stream = req.GetRequestStream
-            Dim contentlen As Integer
-            contentlen = stream.Read(bytes, 0, BufferLength)
+                Dim BufferLength As Integer
+                BufferLength = 2048
+                Dim bytes As Byte() = New Byte(BufferLength) {}
+                Using ftpstream As System.IO.Stream = req.GetRequestStream
+                    Dim contentlen As Integer
+                    contentlen = stream.Read(bytes, 0, BufferLength)
 
-            While contentlen <> 0
-                ftpstream.Write(bytes, 0, contentlen)
-                contentlen = stream.Read(bytes, 0, BufferLength)
-            End While
+                    While contentlen <> 0
+                        ftpstream.Write(bytes, 0, contentlen)
+                        contentlen = stream.Read(bytes, 0, BufferLength)
+                    End While
 
-            stream.Close()
-            ftpstream.Close()
-            End Using
+                    stream.Close()
+                    ftpstream.Close()
+                End Using
             End Using
         Catch ex As Exception
             Dim Message As String = "CLS_FTP.ReplaceUploadFileUsingFTP: " & ex.Message
@@ -326,23 +326,23 @@ Public Class CLS_FTP
             req.KeepAlive = False 'Y esta línea es necesaria para que en el servicio la primera carga no de un error de límite excedido
             req.UseBinary = True
             Using response As FtpWebResponse = CType(req.GetResponse, FtpWebResponse)
-            Using stream = response.GetResponseStream
-            Using f1 As New FileStream(CompleteLocalPath, IO.FileMode.Create)
-            Dim buffer(2047) As Byte
-            Dim bytesRead As Integer = 1
-            While bytesRead <> 0
-                bytesRead = stream.Read(buffer, 0, buffer.Length)
-                f1.Write(buffer, 0, bytesRead)
-            End While
+                Using stream = response.GetResponseStream
+                    Using f1 As New FileStream(CompleteLocalPath, IO.FileMode.Create)
+                        Dim buffer(2047) As Byte
+                        Dim bytesRead As Integer = 1
+                        While bytesRead <> 0
+                            bytesRead = stream.Read(buffer, 0, buffer.Length)
+                            f1.Write(buffer, 0, bytesRead)
+                        End While
 
-            stream.Close()
-            f1.Flush()
-            f1.Close()
-            stream.Close()
-            response.Close()
-            req = Nothing
-            End Using
-            End Using
+                        stream.Close()
+                        f1.Flush()
+                        f1.Close()
+                        stream.Close()
+                        response.Close()
+                        req = Nothing
+                    End Using
+                End Using
             End Using
 
         Catch ex As Exception

@@ -243,18 +243,18 @@ Public Class ayudaMultiplex
         ' Measurements use the list view's own font, with a 500 px layout width.
         Dim g As Graphics = Graphics.FromHwnd(lsvAyuda.Handle), StringFormat As New StringFormat(StringFormat.GenericTypographic)
         Try
-        Dim sizeF As SizeF = g.MeasureString(Titulo, lsvAyuda.Font, 500, StringFormat)
-        ' The width starts at the measured title plus 20, and a row widens it only when its
-        ' measured text exceeds the current width. A 60 px title gives 80, a 100 px row then gives
-        ' 120, and the result is 140.
-        Col_width = sizeF.Width + 20
-        For I = 0 To Rows - 1
-            If dtDATOS.Rows(I).RowState = DataRowState.Deleted Then Continue For
-            sizeF = g.MeasureString(dtDATOS.Rows(I)(col_Name).ToString(), lsvAyuda.Font, 500, StringFormat)
-            If sizeF.Width > Col_width Then
-                Col_width = sizeF.Width + 20
-            End If
-        Next
+            Dim sizeF As SizeF = g.MeasureString(Titulo, lsvAyuda.Font, 500, StringFormat)
+            ' The width starts at the measured title plus 20, and a row widens it only when its
+            ' measured text exceeds the current width. A 60 px title gives 80, a 100 px row then gives
+            ' 120, and the result is 140.
+            Col_width = sizeF.Width + 20
+            For I = 0 To Rows - 1
+                If dtDATOS.Rows(I).RowState = DataRowState.Deleted Then Continue For
+                sizeF = g.MeasureString(dtDATOS.Rows(I)(col_Name).ToString(), lsvAyuda.Font, 500, StringFormat)
+                If sizeF.Width > Col_width Then
+                    Col_width = sizeF.Width + 20
+                End If
+            Next
         Finally
             StringFormat.Dispose()
             g.Dispose()
