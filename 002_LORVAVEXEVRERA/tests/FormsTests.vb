@@ -52,6 +52,11 @@ Public Class FormsTests
         Dim row = Funciones.ayudaF4_(Clientes(), "C02", "Clientes", "CLAVE", "Clave", "NOMBRE", "Nombre")
         ui.Done()
         Assert.Equal("BETA SERVICIOS", row("NOMBRE"))
+
+        ui = UiDriver.When(Of Forms.ayuda)(Sub(d) UiDriver.Click(d, "btnCancelar"))
+        Funciones.ayudaF4_(Clientes(), "C*0", "Clientes", "CLAVE", "Clave", "NOMBRE", "Nombre")   ' an asterisk inside a word is taken as typed
+        ui.Done()
+        Assert.Empty(ui.Messages)
     End Sub
 
     <Fact>
