@@ -145,15 +145,7 @@ Public Class SqlHelper
                     If Tupl IsNot Nothing Then
                         ' On the shared path, CommandTimeout is not passed on. The
                         ' command timeout becomes the shared connection's ConnectionTimeout.
-                        Dim SCmd As SqlCommand = New SqlCommand(SelectStatement, Tupl.Item1, Tupl.Item2)
-                        SCmd.CommandTimeout = Tupl.Item1.ConnectionTimeout
-                        If (Parameters IsNot Nothing) Then SetCommandParameters(SCmd, Parameters)
-                        Dim sda As SqlDataAdapter = New SqlDataAdapter(SCmd)
-                        Dim sdt As DataTable = New DataTable
-                        sda.Fill(sdt)
-                        SCmd.Dispose()
-                        sda.Dispose()
-                        Return sdt
+                        Return ExecuteDatatable(SelectStatement, Tupl.Item1, Tupl.Item2, Parameters)
                     End If
                 Else
                     Dim dt As DataTable = New DataTable
@@ -200,7 +192,7 @@ Public Class SqlHelper
     ''' <param name="Transaction">SQLTransaction a utilizar.</param>
     ''' <returns>DataTable</returns>
     ''' <remarks></remarks>
-    Public Shared Function ExecuteDatatable(ByVal SelectStatement As String, ByVal Connection As SqlConnection, ByVal Transaction As SqlTransaction) As DataTable
+    Public Shared Function ExecuteDatatable(ByVal SelectStatement As String, ByVal Connection As SqlConnection, ByVal Transaction As SqlTransaction, Optional ByVal Parameters As Hashtable = Nothing) As DataTable
         Try
             If (Not String.IsNullOrEmpty(SelectStatement)) AndAlso (Not String.IsNullOrEmpty(Connection.ConnectionString)) Then
                 Dim dt As DataTable = New DataTable
@@ -208,6 +200,7 @@ Public Class SqlHelper
                 ' The connection's connect timeout is reused as the command timeout: 15 seconds
                 ' unless the connection string sets another value.
                 Cmd.CommandTimeout = Connection.ConnectionTimeout
+                If (Parameters IsNot Nothing) Then SetCommandParameters(Cmd, Parameters)
                 Dim da As SqlDataAdapter = New SqlDataAdapter(Cmd)
                 da.Fill(dt)
                 If Cmd IsNot Nothing Then Cmd.Dispose()
