@@ -133,7 +133,7 @@ Partial Public Class AyudaF4
         If dtAyuda.Columns(Col1).DataType.Equals(System.Type.GetType("System.String")) Then
             ' Prefix match on Col1, with single quotes doubled so the filter text cannot end the
             ' literal.
-            fila = dtAyuda.Select(Col1 & " LIKE '" + Replace(System.Text.RegularExpressions.Regex.Replace(Filtro & "", "[\[\]*%]", "[$0]"), "'", "''") & "%'")
+            fila = dtAyuda.Select(Col1 & " LIKE '" + ayudaF4x.EscaparLike_(Filtro) & "%'")
 
             'Si el tipo de dato es datetime
         ElseIf dtAyuda.Columns(Col1).DataType.Equals(System.Type.GetType("System.DateTime")) Then
@@ -232,7 +232,7 @@ Partial Public Class AyudaF4
 
         'Si el tipo de dato es string
         If dtAyuda.Columns(Col1).DataType.Equals(System.Type.GetType("System.String")) Then
-            fila = dtAyuda.Select(Col1 & " LIKE '" + Replace(System.Text.RegularExpressions.Regex.Replace(txtfiltro.Text & "", "[\[\]*%]", "[$0]"), "'", "''") + "%'")
+            fila = dtAyuda.Select(Col1 & " LIKE '" + ayudaF4x.EscaparLike_(txtfiltro.Text) + "%'")
 
             'Si el tipo de dato es datetime
         ElseIf dtAyuda.Columns(Col1).DataType.Equals(System.Type.GetType("System.DateTime")) Then

@@ -164,7 +164,7 @@ Public Class ayuda
             ' columns.
             If dtDATOS.Rows(0).Item(cCAMPO1).GetType.Equals(Type.GetType("System.String")) Then
                 'Fill the table DATA sorted by cCAMPO1
-                dr = dtDATOS.Select(cCAMPO1 & " LIKE '" & System.Text.RegularExpressions.Regex.Replace(cFILTRO.Trim(), "[\[\]*%]", "[$0]").Replace("'", "''") & "%'", cCAMPO1)
+                dr = dtDATOS.Select(cCAMPO1 & " LIKE '" & ayudaF4x.EscaparLike_(cFILTRO.Trim()) & "%'", cCAMPO1)
 
                 ' Clone copies only the schema and the table name, so ImportRow can take the
                 ' selected rows, and they keep the sort order from Select. SetDataTableStyle_

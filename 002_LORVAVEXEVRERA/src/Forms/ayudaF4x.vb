@@ -520,7 +520,7 @@ Public Class ayudaF4x
         Return c
     End Function
     ' Protege el texto para usarlo dentro de un patrón LIKE entre comillas
-    Private Function EscaparLike_(ByVal valor As String) As String
+    Friend Shared Function EscaparLike_(ByVal valor As String) As String
         If valor Is Nothing Then Return ""
         Dim sb As New System.Text.StringBuilder
         For Each ch As Char In valor

@@ -274,7 +274,7 @@ Public Class ayudaF4x__CxC
         Dim Filas As Integer
         ' Quotes are doubled so the words stay inside the RowFilter string literals. Split yields
         ' contadore + 1 items, so palabras(contadore) always exists.
-        Dim palabras() As String = Split(EscaparLike_(txtFiltro.Text.Replace("'", "''")), " ")
+        Dim palabras() As String = Split(ayudaF4x.EscaparLike_(txtFiltro.Text), " ")
         Dim Apalabra As String = palabras(0)
         ' Every word is stored again on each change, so Apalabra2..6 always follow the current
         ' text, whether it was typed word by word, pasted or edited.
@@ -615,17 +615,6 @@ Public Class ayudaF4x__CxC
             cont_caracter += 1
         Loop While True
         Return cont_caracter
-    End Function
-    Private Function EscaparLike_(ByVal texto As String) As String
-        Dim sb As New System.Text.StringBuilder
-        For Each c As Char In texto
-            If c = "["c OrElse c = "]"c OrElse c = "*"c OrElse c = "%"c Then
-                sb.Append("[").Append(c).Append("]")
-            Else
-                sb.Append(c)
-            End If
-        Next
-        Return sb.ToString()
     End Function
 #End Region
 
