@@ -490,7 +490,8 @@ Public NotInheritable Class Funciones
 
             ' Preparando para dividir el intervalo 
             If Seg_ > SegInterval_ Then Seg_ = SegInterval_
-            SegInterval_ = CInt(SegInterval_ / Seg_)
+            ' Mode None leaves no interval to divide: SegInterval_ stays 0, and one segment is made below.
+            If Seg_ > 0 Then SegInterval_ = CInt(SegInterval_ / Seg_)
 
             Dim ResultDates_ As DataTable
             ResultDates_ = New DataTable(String.Format("{0}_{1}", Mode_.ToString, SegInterval_))
@@ -614,7 +615,8 @@ Public NotInheritable Class Funciones
 
             If NumChars <= 0 Then
 
-                Count_ = SplitResult.Length
+                ' One initial a word, but never more than the letters left once symbols are removed.
+                Count_ = Math.Min(SplitResult.Length, Count_)
 
             ElseIf NumChars < Count_ Then
 
@@ -1610,10 +1612,17 @@ Public NotInheritable Class Funciones
             Dim xArreglo1 As String() = New String(299) {}
             Dim Ky As DataGridColumnStyle
 
-            If Not (Datos.TableStyles(0)) Is Nothing Then
+            If Datos.TableStyles.Count > 0 Then
                 For Each Ky In Datos.TableStyles(0).GridColumnStyles
                     xArreglo(j) = Ky.HeaderText
                     xArreglo1(j) = Ky.MappingName
+                    j += 1
+                Next
+            Else
+                ' Without a table style the grid shows the table's own columns, under their names.
+                For Each columna As DataColumn In CType(Datos.DataSource, DataTable).Columns
+                    xArreglo(j) = columna.ColumnName
+                    xArreglo1(j) = columna.ColumnName
                     j += 1
                 Next
             End If

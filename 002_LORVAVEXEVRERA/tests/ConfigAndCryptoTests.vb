@@ -29,6 +29,16 @@ Public Class ConfigAndCryptoTests
         Assert.Equal("server=127.0.0.1;uid=sa;pwd=clave;database=EBOOK", back.CONN_STRING_SIST)
         back.Password = "a;b=c"
         Assert.Equal("a;b=c", New SqlClient.SqlConnectionStringBuilder(back.SystemConnectionString).Password)
+
+        ' Without servers of their own, the password and estuder databases follow the system login, whatever the order it is set in.
+        Dim fresh As New CLS_Config99("Otro", folder) With {.Server = "127.0.0.1", .Username = "sa", .Password = "clave", .DbPass = "PASSWORD", .DbEstuder = "ESTUDER"}
+        Assert.Equal("server=127.0.0.1;uid=sa;pwd=clave;database=PASSWORD", fresh.PassConnectionString)
+        Assert.Equal("server=127.0.0.1;uid=sa;pwd=clave;database=ESTUDER", fresh.EstuderConnectionString)
+        ' Their own login counts for them, with no system login.
+        fresh = New CLS_Config99("Otro", folder) With {.ServerPassword = "127.0.0.1", .UsernamePassword = "sa", .PasswordPassword = "clave", .DbPass = "PASSWORD"}
+        Assert.Equal("server=127.0.0.1;uid=sa;pwd=clave;database=PASSWORD", fresh.PassConnectionString)
+        fresh.ServerEstuder = "127.0.0.1" : fresh.UsernameEstuder = "est" : fresh.PasswordEstuder = "clave" : fresh.DbEstuder = "ESTUDER"
+        Assert.Equal("server=127.0.0.1;uid=est;pwd=clave;database=ESTUDER", fresh.EstuderConnectionString)
     End Sub
 
     <Fact>

@@ -147,6 +147,12 @@ Public Class FormsSqlTests
         Dim dt = Funciones.llenaTabla_("SELECT LOGIN FROM dbTABPASS", LORVAVEX.EVRERA.GLOBAL.CONFIG.CONN_STRING_PASS)
         ui.Done()
         Assert.Equal({"ana", "ben", "cruz"}, dt.Rows.Cast(Of DataRow).Select(Function(r) r(0).ToString()).OrderBy(Function(x) x).ToArray())
+        ' A subquery among the columns and an ORDER BY are left out of the count, and the query is kept as written.
+        ui = UiDriver.When(Of Forms.frmLlenaTabla)(Sub(d) UiDriver.Activated(d))
+        dt = Funciones.llenaTabla_("SELECT LOGIN, (SELECT COUNT(*) FROM dbTABPASS) AS N FROM dbTABPASS WHERE LOGIN <> 'ana' ORDER BY LOGIN", LORVAVEX.EVRERA.GLOBAL.CONFIG.CONN_STRING_PASS)
+        ui.Done()
+        Assert.Empty(ui.Messages)
+        Assert.Equal({"ben", "cruz"}, dt.Rows.Cast(Of DataRow).Select(Function(r) r(0).ToString()).ToArray())
     End Sub
 
     <Fact>

@@ -84,6 +84,27 @@ Public Class FormsTests
         Assert.Equal(0, Funciones.Calculadora_(box))
         ui.Done()
         Assert.Equal("5", box.Text)
+
+        ' Each operator applies the pending one; under a comma culture the display keeps the "." that Val and the inverse read.
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("es-ES")
+        Try
+            ui = UiDriver.When(Of Forms.Calculadora)(Sub(d)
+                                                         UiDriver.Type("2-3+4=")
+                                                         Assert.Equal("3", UiDriver.Ctl(Of TextBox)(d, "txtdisplay").Text)
+                                                         UiDriver.Type("1/4=*4=")
+                                                         Assert.Equal("1", UiDriver.Ctl(Of TextBox)(d, "txtdisplay").Text)
+                                                         For Each b In {"btn0", "btnpoint", "btn5", "btninverse"}
+                                                             UiDriver.Click(d, b)
+                                                         Next
+                                                         UiDriver.Key(Keys.Enter)
+                                                     End Sub)
+            Funciones.Calculadora_(box)
+            ui.Done()
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+        Assert.Equal("2", box.Text)
     End Sub
 
     <Fact>

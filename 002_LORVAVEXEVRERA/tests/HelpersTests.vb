@@ -46,6 +46,11 @@ Public Class HelpersTests
         Assert.Throws(Of FormatException)(Function() CLS_DateTime.ParseExact("no es fecha"))
         Assert.Equal("Marzo", CLS_DateTime.GetMonthName_ESMX(3))
         Assert.Null(CLS_DateTime.GetMonthName_ESMX(13))
+        ' Mode None keeps the interval whole.
+        Dim whole = Funciones.SplitDate(New Date(2024, 3, 1), New Date(2024, 3, 31), 4, Funciones.eSplitDateMode.None)
+        Assert.Equal({"2024-03-01", "2024-03-31 23:59:59"}, {CDate(whole.Rows.Cast(Of DataRow).Single()("StartDate")).ToString("yyyy-MM-dd"), CDate(whole.Rows(0)("EndDate")).ToString("yyyy-MM-dd HH:mm:ss")})
+        ' A name with fewer letters than words gives the letters it has.
+        Assert.Equal("A", Funciones.GetNameInitials("A & -"))
     End Sub
 
     Public Class Registro

@@ -47,30 +47,33 @@ Public Class OutsideServersTests
         Dim port As Integer
         Dim mail = StartMailServer(port)
         BusinessLayer.CLS_Email.SendEmailMessage("127.0.0.1", port, "", "", "ventas@corp.local", "Ventas", "ana@corp.local", "Aviso", "Texto simple")
-        BusinessLayer.CLS_Email.SendEmailMessage("127.0.0.1", port, "", "", "ventas@corp.local", "Ventas", New List(Of String) From {"no es correo", "ana@corp.local"},
+        BusinessLayer.CLS_Email.SendEmailMessage("127.0.0.1", port, "", "", "ventas@corp.local", "Ventas", New List(Of String) From {"no es correo", "ana@corp.local", "luis@corp.local"},
                                                  "Estado de cuenta", "<b>Saldo</b>", True, True, New List(Of String) From {Attachment()}, False, New List(Of String) From {"jefe@corp.local"})
 
         Assert.Equal("ventas@corp.local" & vbLf & "ana@corp.local", Received(mail, 1, "envelope.txt"))
         Assert.Equal("Aviso", Received(mail, 1, "subject.txt"))
-        ' Invalid addresses are dropped; this overload mails the first valid To address and the CC list.
-        Assert.Equal("ventas@corp.local" & vbLf & "ana@corp.local" & vbLf & "jefe@corp.local", Received(mail, 2, "envelope.txt"))
+        ' Invalid addresses are dropped; this overload mails one message to the valid To addresses and the CC list.
+        Assert.Equal("ventas@corp.local" & vbLf & "ana@corp.local" & vbLf & "luis@corp.local" & vbLf & "jefe@corp.local", Received(mail, 2, "envelope.txt"))
         Dim eml = Received(mail, 2, "message.eml")
         Assert.Contains("Cc: jefe@corp.local", eml)
         Assert.Contains("X-Priority: 1", eml)
         Assert.Equal("Estado de cuenta", Received(mail, 2, "subject.txt"))
         Assert.Equal("<b>Saldo</b>" & vbCrLf, Received(mail, 2, "body.html"))
         Assert.Equal("saldo 1500", Received(mail, 2, "informe.txt"))
+        ' A mail that can't be sent is reported, not counted as sent.
+        Assert.Throws(Of FileNotFoundException)(Function() BusinessLayer.CLS_Email.SendEmailMessage("127.0.0.1", port, "", "", "ventas@corp.local", "Ventas", {"ana@corp.local"},
+                                                                                                  "Aviso", "Texto", False, False, {Path.Combine(_dir, "no existe.txt")}, False))
     End Sub
 
     <Fact>
     Public Sub Email_SendNotificationEmail_MeetingRequest()
         Dim port As Integer
         Dim mail = StartMailServer(port)
-        BusinessLayer.CLS_Email.SendNotificationEmail("127.0.0.1", port, "", "", False, "agenda@corp.local", "ana@corp.local", "Agenda", "Junta", "Revisión mensual",
+        BusinessLayer.CLS_Email.SendNotificationEmail("127.0.0.1", port, "", "", False, "agenda@corp.local", "ana@corp.local", "Agenda", "Junta", "Orden:" & vbCrLf & "cierre",
                                                       New Date(2026, 3, 2, 10, 0, 0, DateTimeKind.Utc), New Date(2026, 3, 2, 11, 0, 0, DateTimeKind.Utc), "Sala 1")
         Dim eml = Received(mail, 1, "message.eml")
         Assert.Contains("text/calendar; method=REQUEST", eml)
-        For Each line In {"METHOD:REQUEST", "DTSTART:20260302T100000Z", "DTEND:20260302T110000Z", "LOCATION: Sala 1", "SUMMARY:Junta", "ORGANIZER:MAILTO:agenda@corp.local", "TRUE:mailto:ana@corp.local"}
+        For Each line In {"METHOD:REQUEST", "DESCRIPTION:Orden:\ncierre", "DTSTART:20260302T100000Z", "DTEND:20260302T110000Z", "LOCATION: Sala 1", "SUMMARY:Junta", "ORGANIZER:MAILTO:agenda@corp.local", "TRUE:mailto:ana@corp.local"}
             Assert.Contains(line & vbCrLf, eml)
         Next
     End Sub
@@ -88,6 +91,8 @@ Public Class OutsideServersTests
         Try
             BusinessLayer.CLS_Email.SendEmailBySendGrid("127.0.0.1", port, "apikey", "SG.clave", "Factura", "<p>Adjunta</p>", " cobranza@corp.local ", "Cobranza",
                                                          New List(Of String) From {"ana@corp.local"}, New List(Of String) From {"jefe@corp.local"}, New List(Of String) From {Attachment()})
+            ' With no CC list it mails the To list.
+            BusinessLayer.CLS_Email.SendEmailBySendGrid("127.0.0.1", port, "apikey", "SG.clave", "Aviso", "<p>Hola</p>", "cobranza@corp.local", "Cobranza", New List(Of String) From {"luis@corp.local"}, Nothing, Nothing)
         Finally
             Net.ServicePointManager.ServerCertificateValidationCallback = Nothing
         End Try
@@ -96,7 +101,8 @@ Public Class OutsideServersTests
         Assert.Equal("cobranza@corp.local" & vbLf & "jefe@corp.local", Received(mail, 2, "envelope.txt"))
         Assert.Equal("<p>Adjunta</p>" & vbCrLf & vbCrLf, Received(mail, 1, "body.html").Replace(vbLf, vbCrLf).Replace(vbCr & vbCrLf, vbCrLf))
         Assert.Equal("saldo 1500", Received(mail, 2, "informe.txt"))
-        Assert.False(Directory.Exists(Path.Combine(mail, "3")))
+        Assert.Equal("cobranza@corp.local" & vbLf & "luis@corp.local", Received(mail, 3, "envelope.txt"))
+        Assert.False(Directory.Exists(Path.Combine(mail, "4")))
     End Sub
 
     <Fact>
@@ -329,6 +335,20 @@ Public Class OutsideServersTests
             Assert.Equal({"Clave", "Saldo"}, {sheet.GetRow(0).GetCell(0).StringCellValue, sheet.GetRow(0).GetCell(1).StringCellValue})
             Assert.Equal("C02", sheet.GetRow(2).GetCell(0).StringCellValue)
             Assert.Equal(1500.5, sheet.GetRow(1).GetCell(1).NumericCellValue)
+        End Using
+
+        ' A grid without a table style exports the table's own columns, under their names.
+        Environment.SetEnvironmentVariable("EXCEL_STUB_DIR", _dir)
+        ui = UiDriver.When(Of Form)(Sub(d) Return)
+        Try
+            Funciones.ExportaDataGrid2Excel(New DataGrid With {.DataSource = dt})
+        Finally
+            Environment.SetEnvironmentVariable("EXCEL_STUB_DIR", Nothing)
+        End Try
+        ui.Done()
+        Using fs = IO.File.OpenRead(Path.Combine(_dir, "Book1.xls"))
+            Dim sheet = New NPOI.HSSF.UserModel.HSSFWorkbook(fs).GetSheetAt(0)
+            Assert.Equal({"CLAVE", "SALDO", "C02"}, {sheet.GetRow(0).GetCell(0).StringCellValue, sheet.GetRow(0).GetCell(1).StringCellValue, sheet.GetRow(2).GetCell(0).StringCellValue})
         End Using
     End Sub
 

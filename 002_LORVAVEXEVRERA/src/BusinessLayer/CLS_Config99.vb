@@ -28,6 +28,10 @@ Public Class CLS_Config99
     Private _loginEstuder As String
     Private _passwordEstuder As String
 
+    ' True while the password or estuder login is the system login, copied because it had no server of its own.
+    Private _passwordFromSystem As Boolean
+    Private _estuderFromSystem As Boolean
+
     Private _dbSystem As String
     Private _dbPass As String
     Private _dbEstuder As String
@@ -86,6 +90,7 @@ Public Class CLS_Config99
         End Get
         Set(value As String)
             _serverPassword = value
+            _passwordFromSystem = False
             SetConectionStrings()
         End Set
     End Property
@@ -97,6 +102,7 @@ Public Class CLS_Config99
         End Get
         Set(value As String)
             _loginPassword = value
+            _passwordFromSystem = False
             SetConectionStrings()
         End Set
     End Property
@@ -107,6 +113,7 @@ Public Class CLS_Config99
         End Get
         Set(value As String)
             _passwordPassword = value
+            _passwordFromSystem = False
             SetConectionStrings()
         End Set
     End Property
@@ -117,6 +124,7 @@ Public Class CLS_Config99
         End Get
         Set(ByVal value As String)
             _serverEstuder = value
+            _estuderFromSystem = False
             SetConectionStrings()
         End Set
     End Property
@@ -127,6 +135,7 @@ Public Class CLS_Config99
         End Get
         Set(ByVal value As String)
             _loginEstuder = value
+            _estuderFromSystem = False
             SetConectionStrings()
         End Set
     End Property
@@ -137,6 +146,7 @@ Public Class CLS_Config99
         End Get
         Set(ByVal value As String)
             _passwordEstuder = value
+            _estuderFromSystem = False
             SetConectionStrings()
         End Set
     End Property
@@ -163,7 +173,7 @@ Public Class CLS_Config99
         Set(value As String)
             _dbPass = value
 
-            If Not String.IsNullOrEmpty(_login) Then
+            If Not String.IsNullOrEmpty(_loginPassword) Then
                 _PassConnectionString = SqlHelper.SqlLoginConnectionString(_serverPassword.Trim(), _loginPassword.Trim(), _passwordPassword.Trim(), _dbPass.Trim())
             Else
                 _PassConnectionString = String.Format("Persist Security Info=False; Integrated Security=True; Initial Catalog={0}; Server={1}", _dbPass.Trim(), _serverPassword.Trim())
@@ -178,7 +188,7 @@ Public Class CLS_Config99
         Set(ByVal value As String)
             _dbEstuder = value
 
-            If Not String.IsNullOrEmpty(_login) Then
+            If Not String.IsNullOrEmpty(_loginEstuder) Then
                 _EstuderConnectionString = SqlHelper.SqlLoginConnectionString(_serverEstuder.Trim(), _loginEstuder.Trim(), _passwordEstuder.Trim(), _dbEstuder.Trim())
             Else
                 _EstuderConnectionString = String.Format("Persist Security Info=False; Integrated Security=True; Initial Catalog={0}; Server={1}", _dbEstuder.Trim(), _serverEstuder.Trim())
@@ -371,7 +381,8 @@ Public Class CLS_Config99
             _SystemConnectionString = String.Format("Persist Security Info=False; Integrated Security=True; Initial Catalog={0}; Server={1}", _dbSystem.Trim(), _server.Trim())
         End If
 
-        If String.IsNullOrWhiteSpace(_serverPassword) Then
+        If _passwordFromSystem OrElse String.IsNullOrWhiteSpace(_serverPassword) Then
+            _passwordFromSystem = True
             _serverPassword = If(String.IsNullOrWhiteSpace(_server), "", _server.Trim())
             _loginPassword = If(String.IsNullOrWhiteSpace(_login), "", _login.Trim())
             _passwordPassword = If(String.IsNullOrWhiteSpace(_password), "", _password.Trim())
@@ -383,7 +394,8 @@ Public Class CLS_Config99
             _PassConnectionString = String.Format("Persist Security Info=False; Integrated Security=True; Initial Catalog={0}; Server={1}", _dbPass.Trim(), _serverPassword.Trim())
         End If
 
-        If String.IsNullOrWhiteSpace(_serverEstuder) Then
+        If _estuderFromSystem OrElse String.IsNullOrWhiteSpace(_serverEstuder) Then
+            _estuderFromSystem = True
             _serverEstuder = If(String.IsNullOrWhiteSpace(_server), "", _server.Trim())
             _loginEstuder = If(String.IsNullOrWhiteSpace(_login), "", _login.Trim())
             _passwordEstuder = If(String.IsNullOrWhiteSpace(_password), "", _password.Trim())
@@ -612,6 +624,7 @@ Public Class CLS_Config99
         value = DesencriptaDatos(value)
         _LicenseSerial = value
 
+        _passwordFromSystem = False : _estuderFromSystem = False
         SetConectionStrings()
 
         value = GetValue("configuration/LicenseSettings", "Server", "")

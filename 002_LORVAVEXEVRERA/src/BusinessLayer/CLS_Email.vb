@@ -53,8 +53,10 @@ Public Class CLS_Email
         meetingDetails.AppendLine(String.Format("DTEND:{0:yyyyMMddTHHmmssZ}", EndDate.ToUniversalTime))
         meetingDetails.AppendLine(String.Format("LOCATION: {0}", Location))
         meetingDetails.AppendLine(String.Format("UID:{0}", Guid.NewGuid.ToString))
-        meetingDetails.AppendLine(String.Format("DESCRIPTION:{0}", srtMessage))
-        meetingDetails.AppendLine(String.Format("X-ALT-DESC;FMTTYPE=text/html:{0}", srtMessage))
+        ' A line break inside a value is written as "\n" (RFC 2445, 4.3.11), so a message of several lines stays one property.
+        Dim descripcion As String = srtMessage.Replace(vbCrLf, vbLf).Replace(vbCr, vbLf).Replace(vbLf, "\n")
+        meetingDetails.AppendLine(String.Format("DESCRIPTION:{0}", descripcion))
+        meetingDetails.AppendLine(String.Format("X-ALT-DESC;FMTTYPE=text/html:{0}", descripcion))
         meetingDetails.AppendLine(String.Format("SUMMARY:{0}", maillMSG.Subject))
         meetingDetails.AppendLine(String.Format("ORGANIZER:MAILTO:{0}", SrtFrom))
         meetingDetails.AppendLine(String.Format("ATTENDEE;CN ="))
@@ -417,6 +419,8 @@ Public Class CLS_Email
         Try
             If (Not String.IsNullOrEmpty(SmtpServer)) Then
                 If (SmtpPort > 0) Then
+                    ' A recipient that fails does not stop the others; the last failure is thrown once all were tried.
+                    Dim fallo As Exception = Nothing
                     For Each strT In strTo
                         Try
                             If (Not String.IsNullOrEmpty(strT)) Then
@@ -464,9 +468,10 @@ Public Class CLS_Email
 
                             End If
                         Catch ex As Exception
-
+                            fallo = ex
                         End Try
                     Next
+                    If fallo IsNot Nothing Then Throw fallo
                 Else
                     Throw New Exception(String.Format("No se ha especificado Puerto de SMTP ({0}).", SmtpPort.ToString))
                 End If
@@ -559,6 +564,9 @@ Public Class CLS_Email
                 If (SmtpPort > 0) Then
                     If (Not String.IsNullOrEmpty(strTo(0))) Then
                         Dim _mailMessage As New System.Net.Mail.MailMessage(New System.Net.Mail.MailAddress(strFrom.Trim, displayNameFrom.Trim), New System.Net.Mail.MailAddress(strTo(0).Trim))
+                        For Each strT In strTo.Skip(1)
+                            _mailMessage.To.Add(New System.Net.Mail.MailAddress(strT.Trim))
+                        Next
                         For Each _TempCC In strToCC
 
                             Dim _addressCC As New System.Net.Mail.MailAddress(_TempCC)
@@ -760,7 +768,7 @@ Public Class CLS_Email
                 For Each sTemp In sTo
                     _ToList.Add(sTemp.Trim)
                 Next
-                For Each sTemp In sCC
+                For Each sTemp In If(sCC, New List(Of String))
                     _ToList.Add(sTemp.Trim)
                 Next
                 .ReceiverList = _ToList

@@ -133,14 +133,14 @@ Public Class Calculadora
 
         operando2Valid = True
 
-        ' When a first operand is already held, the display value is combined with it using this
-        ' button's own operation, and the running result is shown. For example, 8 / 2 / shows 4.
+        ' When a first operand is already held, the display value is combined with it by the
+        ' pending operator, and the running result is shown. For example, 8 / 2 / shows 4.
         If operando1Valid Then
             ' Val reads the leading number with "." as the decimal point. It yields 0 for empty
             ' text or an error message left on the display.
             operando2 = Val(txtdisplay.Text)
-            If operando2 <> 0.0# Then
-                operando1 = operando1 / operando2
+            If operando2 <> 0.0# OrElse operador <> "/"c Then
+                operando1 = OperacionPendiente_()
             Else
                 ' The message stays until the next digit or keypress clears it via limpaExibicao.
                 ' Both operands are dropped.
@@ -152,7 +152,7 @@ Public Class Calculadora
                 operando2Valid = False
                 Exit Sub
             End If
-            txtdisplay.Text = operando1
+            txtdisplay.Text = operando1.ToString(Globalization.CultureInfo.InvariantCulture)
 
         Else
             operando1 = Val(txtdisplay.Text)
@@ -171,8 +171,8 @@ Public Class Calculadora
 
         If operando1Valid Then
             operando2 = Val(txtdisplay.Text)
-            operando1 = operando1 * operando2
-            txtdisplay.Text = operando1
+            operando1 = OperacionPendiente_()
+            txtdisplay.Text = operando1.ToString(Globalization.CultureInfo.InvariantCulture)
         Else
             operando1 = Val(txtdisplay.Text)
             operando1Valid = True
@@ -190,8 +190,8 @@ Public Class Calculadora
 
         If operando1Valid Then
             operando2 = Val(txtdisplay.Text)
-            operando1 = operando1 - operando2
-            txtdisplay.Text = operando1
+            operando1 = OperacionPendiente_()
+            txtdisplay.Text = operando1.ToString(Globalization.CultureInfo.InvariantCulture)
 
         Else
             operando1 = Val(txtdisplay.Text)
@@ -210,8 +210,8 @@ Public Class Calculadora
 
         If operando1Valid Then
             operando2 = Val(txtdisplay.Text)
-            operando1 = operando1 + operando2
-            txtdisplay.Text = operando1
+            operando1 = OperacionPendiente_()
+            txtdisplay.Text = operando1.ToString(Globalization.CultureInfo.InvariantCulture)
 
         Else
             operando1 = Val(txtdisplay.Text)
@@ -225,6 +225,23 @@ Public Class Calculadora
         txtdisplay.Focus()
         txtdisplay.SelectionStart = Len(txtdisplay.Text)
     End Sub
+
+    ''' <summary>
+    ''' operando1 combined with operando2 by the pending operator, the one pressed before the
+    ''' second number, so 2 - 3 + shows -1.
+    ''' </summary>
+    Private Function OperacionPendiente_() As Double
+        Select Case operador
+            Case "+"c
+                Return operando1 + operando2
+            Case "-"c
+                Return operando1 - operando2
+            Case "*"c
+                Return operando1 * operando2
+            Case Else
+                Return operando1 / operando2
+        End Select
+    End Function
 
     Private Sub btnequal_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnequal.Click
         Dim resultado, temp As Double
@@ -265,7 +282,7 @@ Public Class Calculadora
         operando2Valid = False
         operando1Valid = False
 
-        txtdisplay.Text = resultado
+        txtdisplay.Text = resultado.ToString(Globalization.CultureInfo.InvariantCulture)
         operando1 = resultado
         ' Overwrites memory with each result, so M+ after "=" adds to this result rather than to
         ' earlier memory.
@@ -278,7 +295,7 @@ Public Class Calculadora
 
     Private Sub btnnegative_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnnegative.Click
         ' Val turns non-numeric text into 0, so negating an error message shows 0.
-        txtdisplay.Text = -Val(txtdisplay.Text)
+        txtdisplay.Text = (-Val(txtdisplay.Text)).ToString(Globalization.CultureInfo.InvariantCulture)
         limpaExibicao = True
         txtdisplay.Focus()
         txtdisplay.SelectionStart = Len(txtdisplay.Text)
@@ -286,11 +303,11 @@ Public Class Calculadora
 
     Private Sub btninverse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btninverse.Click
         Try
-            ' This implicit conversion follows the current culture, unlike Val. Empty or
-            ' non-numeric text throws and lands in the Catch.
-            Dim inverso As Double = txtdisplay.Text
+            ' Read with "." as the decimal point, as Val does. Empty or non-numeric text throws and
+            ' lands in the Catch.
+            Dim inverso As Double = Double.Parse(txtdisplay.Text, Globalization.CultureInfo.InvariantCulture)
             If inverso <> 0.0# Then
-                txtdisplay.Text = 1.0# / inverso
+                txtdisplay.Text = (1.0# / inverso).ToString(Globalization.CultureInfo.InvariantCulture)
             Else
                 txtdisplay.Text = "División entre cero"
             End If
@@ -306,7 +323,7 @@ Public Class Calculadora
             If CDbl(txtdisplay.Text) < 0.0# Then
                 txtdisplay.Text = "Entrada incorrecta para la función"
             Else
-                txtdisplay.Text = Math.Log(CDbl(txtdisplay.Text))
+                txtdisplay.Text = Math.Log(Double.Parse(txtdisplay.Text, Globalization.CultureInfo.InvariantCulture)).ToString(Globalization.CultureInfo.InvariantCulture)
             End If
         Catch ex As Exception
             txtdisplay.Text = "Entrada incorrecta para função"
@@ -320,7 +337,7 @@ Public Class Calculadora
             If CDbl(txtdisplay.Text) < 0.0# Then
                 txtdisplay.Text = "Resultado Indefinido."
             Else
-                txtdisplay.Text = Math.Sqrt(Val(txtdisplay.Text))
+                txtdisplay.Text = Math.Sqrt(Val(txtdisplay.Text)).ToString(Globalization.CultureInfo.InvariantCulture)
             End If
 
         Catch ex As Exception
@@ -341,7 +358,7 @@ Public Class Calculadora
 
 
     Private Sub btnmr_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnmr.Click
-        txtdisplay.Text = m.ToString
+        txtdisplay.Text = m.ToString(Globalization.CultureInfo.InvariantCulture)
     End Sub
 
     Private Sub btnmc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnmc.Click

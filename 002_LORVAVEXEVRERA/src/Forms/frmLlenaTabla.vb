@@ -47,9 +47,13 @@ Public Class frmLlenaTabla
 
 			Dim dtr As DialogResult
 			con = New SqlConnection(_ConnString)
-			' Count query reuses everything from the first "FROM" onward, e.g. "select a from t
-			' where x=1" becomes "SELECT COUNT(*) FROM T WHERE X=1;".
-			Dim cmd As New SqlCommand("SELECT COUNT(*) " & Mid(_Query.Trim.ToUpper, InStr(_Query.Trim.ToUpper, "FROM")) & ";", con)
+			' Count query reuses everything from the first "FROM" outside parentheses onward, as
+			' written and without a last ORDER BY, e.g. "select a, (select max(b) from u) from t
+			' where x='a' order by a" becomes "SELECT COUNT(*) from t where x='a';". A FROM or ORDER
+			' BY is outside parentheses when the text after it closes every parenthesis it opens.
+			Const fuera As String = "(?=(?>[^()]+|\((?<d>)|\)(?<-d>))*(?(d)(?!))$)"
+			Dim cuenta As String = System.Text.RegularExpressions.Regex.Replace(_Query.Trim, "\sORDER\s+BY\s" & fuera & ".*", "", System.Text.RegularExpressions.RegexOptions.IgnoreCase Or System.Text.RegularExpressions.RegexOptions.Singleline)
+			Dim cmd As New SqlCommand("SELECT COUNT(*) " & cuenta.Substring(System.Text.RegularExpressions.Regex.Match(cuenta, "\bFROM\b" & fuera, System.Text.RegularExpressions.RegexOptions.IgnoreCase).Index) & ";", con)
 			Dim dttmp As System.Data.DataTable
 			Dim rowtmp As DataRow
 			Dim r As SqlDataReader
